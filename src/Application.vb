@@ -87,8 +87,8 @@ Public NotInheritable Class Application
       End If
     End Try
 
-    XmlSettings.GetConfigFile.LoadConfigFile()
-    XmlSettings.GetConfigFile.WriteConfigFile()
+    XmlSettings.GetInstance().LoadConfigFile()
+    XmlSettings.GetInstance().WriteConfigFile()
 
     If MustShowSplashScreen Then
       ' Passing False to Show means the splash never closes itself, so some code has to close it

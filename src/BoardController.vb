@@ -142,6 +142,29 @@ Public NotInheritable Class BoardController
 
 #Region "方法"
 
+    ''' <summary>
+    ''' Opens the board once the licence check has passed: the cache, the drawing layer with a first
+    ''' paper, the drawing window, the panel, the start-up capture, the recogniser and the tray icon.
+    ''' </summary>
+    Public Sub Initialize()
+        AppState.CacheManager = New SmartStudio.WPFComponent.FileHelper.CacheFilesManager()
+        AppState.ClipboardData = New Evdenex.DrawingLib.Controls.InputAndShowLayer()
+        AppState.DrawingBoard = AppState.ClipboardData.Canvas
+        AppState.DrawingBoard.DrawingPapers.AddPaper()
+        ' The first paper shows the captured screen, so the window opens as FullScreen.
+        GetDrawingWindow().WinState = DrawingWindow.WinStateEnum.FullScreen
+        _mainPanel = New MainPanel
+        AppState.MainPanelView = _mainPanel
+        AddHandler _mainPanel.WinModeChanged, Sub(sender As Object, e As BoardArgs) SetDisplayMode(e)
+        _mainPanel.ScreenCapture()
+        InitializeShapeRecognizer()
+        InitNotifyIcon()
+        _mainPanel.Show()
+        If Application._splashScreen IsNot Nothing Then
+            Application._splashScreen.Close(New TimeSpan(0))
+        End If
+    End Sub
+
     Private Function GetDrawingWindow() As DrawingWindow
         AppState.ActiveDrawingWindow = New DrawingWindow
         AppState.ActiveDrawingWindow.Content = AppState.ClipboardData
@@ -225,7 +248,7 @@ Public NotInheritable Class BoardController
     Private Sub InitNotifyIcon()
         _notifyIcon = New System.Windows.Forms.NotifyIcon
 
-        _notifyIcon.Icon = New System.Drawing.Icon(System.Windows.Application.GetResourceStream(New Uri("Res/logo.ico")).Stream)
+        _notifyIcon.Icon = New System.Drawing.Icon(System.Windows.Application.GetResourceStream(New Uri("Res/logo.ico", UriKind.Relative)).Stream)
         '赋值icon对象
         _notifyIcon.Text = CStr(Application.Current.Resources("GiftNotable"))
         '气泡（其实是tooltip）名称
@@ -418,6 +441,35 @@ Public NotInheritable Class BoardController
 
         End Sub
 
+        Public Shared Function GetCurrent() As KeyBoardHost
+            If _host Is Nothing Then
+                _host = New KeyBoardHost
+            End If
+            Return _host
+        End Function
+
+        ''' <summary>
+        ''' Shows the on-screen keyboard, created on first use, owned by owner.
+        ''' </summary>
+        Public Sub ShowKeyboard(ByVal owner As Window)
+            If _keyBoard Is Nothing Then
+                _keyBoard = New MainKeyBoard
+            End If
+            _keyBoard.Owner = owner
+            _keyBoard.Show()
+        End Sub
+
+        ''' <summary>
+        ''' Keeps an open keyboard on the board window and above the file dialog that follows, so a
+        ''' file name can still be typed.
+        ''' </summary>
+        Public Sub LockDrawingBoardPage(ByVal window As Window)
+            If _keyBoard IsNot Nothing Then
+                _keyBoard.Owner = window
+                _keyBoard.Topmost = True
+            End If
+        End Sub
+
     End Class
 
     Public NotInheritable Class TextEditorWindow
@@ -425,6 +477,11 @@ Public NotInheritable Class BoardController
 
         Private Shared _editorWindow As TextEditorWindow
         Private _editor As Evdenex.Controls.TextEditor.RichTextEditor
+
+        Private Sub New()
+            _editor = New Evdenex.Controls.TextEditor.RichTextEditor
+            Content = _editor
+        End Sub
 
         Public Shared Function GetInstance() As TextEditorWindow
             If _editorWindow Is Nothing Then

@@ -42,7 +42,7 @@ Public Class DrawingWindowModel
             ' Each open gets a fresh folder named by a new Guid, so it never reuses the old unpack
             ' location. This is set before FileOpenPackage, so it has already changed if the open
             ' then fails.
-            AppState.DrawingBoard.LanuchPath = IO.Path.Combine(UserSettings.GetCurrent().GetPackageLocation(), Guid.NewGuid.ToString)
+            AppState.DrawingBoard.LanuchPath = IO.Path.Combine(UserSettings.GetInstance().GetPackageLocation(), Guid.NewGuid.ToString)
             AppState.DrawingBoard.FileOpenPackage(strFileName)
             ' FileName is updated only when FileOpenPackage did not throw. After a failed open,
             ' File_Save still targets the previous file.
@@ -60,7 +60,7 @@ Public Class DrawingWindowModel
     Private Function PromptSaveFileAndContinue() As Boolean
         Dim blnCanContinue As Boolean = True
         If AppState.IsRunning = False Then
-            Select Case Windows.MessageBox.Show(Application.Current.Resources("PromptSaveQuestion").ToString, Application.Current.Resources("FileSaveAnsweredNo").ToString, MessageBoxButton.YesNoCancel, MessageBoxImage.Question, MessageBoxResult.Yes)
+            Select Case System.Windows.MessageBox.Show(Application.Current.Resources("PromptSaveQuestion").ToString, Application.Current.Resources("FileSaveAnsweredNo").ToString, MessageBoxButton.YesNoCancel, MessageBoxImage.Question, MessageBoxResult.Yes)
                 Case MessageBoxResult.Yes
                     File_Save()
                 Case MessageBoxResult.No
@@ -599,7 +599,7 @@ Public Class DrawingWindowModel
         Dim HelpFile As String = System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "Help\ZaltaRo.chm")
         ' A missing help file is reported before any process is started.
         If System.IO.File.Exists(HelpFile) = False Then
-            Windows.MessageBox.Show(Application.Current.Resources("HelpFileNotFound").ToString)
+            System.Windows.MessageBox.Show(Application.Current.Resources("HelpFileNotFound").ToString)
             Exit Sub
         End If
         Try

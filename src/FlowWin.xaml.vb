@@ -5,6 +5,18 @@ Imports System.Windows.Input
 Partial Public Class FlowWin
     Public Delegate Sub FlowWinHandler(ByVal sender As Object, ByVal action As FlowWinAction)
 
+    ''' <summary>
+    ''' FLOWMENU asks for the tool panel (ZoomIn); PICCLOSE closes the bubble (ZoomOut).
+    ''' </summary>
+    Public Enum FlowWinAction
+        ZoomIn
+        ZoomOut
+        Close
+        ROLLCALL
+        FLOWMENU = ZoomIn
+        PICCLOSE = ZoomOut
+    End Enum
+
 #Region "ŁŘîô"
     Public Event FlowWinEvent As FlowWinHandler
 #End Region

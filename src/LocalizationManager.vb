@@ -54,8 +54,9 @@ Public NotInheritable Class LocalizationManager
       End If
     End If
     If result = String.Empty Then
-      ' If nothing matched, fall back to the value of the second entry (position 1).
-      result = GetCultureMap().Values.Cast(Of Object)().ElementAtOrDefault(1).ToString()
+      ' If nothing matched, fall back to the value of the second entry (position 1), or to
+      ' Nothing when the table has no second entry.
+      result = CStr(GetCultureMap().Values.Cast(Of Object)().ElementAtOrDefault(1))
     End If
     Return result
   End Function
@@ -88,16 +89,16 @@ Public NotInheritable Class LocalizationManager
     ' OrderedDictionary keeps insertion order, which the index-based lookups in FindCulture rely
     ' on.
     Dim map As New System.Collections.Specialized.OrderedDictionary()
-    map.Add("", "")
-    map.Add("", "")
-    map.Add("", "")
-    map.Add("", "")
-    map.Add("", "")
-    map.Add("", "")
-    map.Add("", "")
-    map.Add("", "")
-    map.Add("", "")
-    map.Add("", "")
+    map("") = ""
+    map("") = ""
+    map("") = ""
+    map("") = ""
+    map("") = ""
+    map("") = ""
+    map("") = ""
+    map("") = ""
+    map("") = ""
+    map("") = ""
     Return map
   End Function
 End Class

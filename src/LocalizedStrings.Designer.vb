@@ -1,3 +1,5 @@
+Namespace My.Resources
+
 '''<summary>
 '''  A strongly-typed resource class, for looking up localized strings, etc.
 '''</summary>
@@ -35,4 +37,24 @@ Friend Module LocalizedStrings
     Friend Sub SetResourceCulture(ByVal value As Global.System.Globalization.CultureInfo)
         resourceCulture = value
     End Sub
+
+    '''<summary>
+    '''  Looks up a localized string similar to the about text: {0} the product name, {1} the version information.
+    '''</summary>
+    Friend ReadOnly Property lanAbout() As String
+        Get
+            Return GetResourceManager().GetString("lanAbout", resourceCulture)
+        End Get
+    End Property
+
+    '''<summary>
+    '''  Looks up a localized string similar to the change-log label: {0} the component name.
+    '''</summary>
+    Friend ReadOnly Property newfeatures() As String
+        Get
+            Return GetResourceManager().GetString("newfeatures", resourceCulture)
+        End Get
+    End Property
 End Module
+
+End Namespace

@@ -7,6 +7,50 @@ Partial Public Class MainPanel
 
 End Class
 
+''' <summary>
+''' Display modes of the board. The names the panel raises stand for the mode they ask for, so
+''' BoardController switches only Tool, Flow and FullScreen.
+''' </summary>
+Public Enum BoardArgs
+    Tool
+    Flow
+    FullScreen
+    FlowBar = Flow
+    FlowIcon = Flow
+    Normal = Tool
+    Desktop = FullScreen
+    Finish = FullScreen
+End Enum
+
+''' <summary>
+''' What happens to the board when a slide show ends. saveTheAnnotation and SaveAnnotation are one
+''' value.
+''' </summary>
+Public Enum SlideShowEndOperation
+    NoOpera
+    CloseBoard
+    SaveAndCloseBoard
+    SaveAnnotation
+    saveTheAnnotation = SaveAnnotation
+End Enum
+
+''' <summary>
+''' ToolType names that SetDrawingTool(String) parses.
+''' </summary>
+Public NotInheritable Class ReginConst
+    Public Const DrawingToolMouse As String = "Selection"
+    Public Const DrawingToolRedo As String = "Brush"
+End Class
+
+''' <summary>
+''' Tools applied again, in this order, when the panel comes back from Flow: the same pair the first
+''' page gets.
+''' </summary>
+Public NotInheritable Class ToolbarViewModel
+    Public Shared ReadOnly RadiationTool As String = ReginConst.DrawingToolMouse
+    Public Shared ReadOnly SelectedTool As String = ReginConst.DrawingToolRedo
+End Class
+
 #Region " EnumCommandString "
 
 Public Enum EnumCommandString

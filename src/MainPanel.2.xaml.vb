@@ -234,10 +234,13 @@ Partial Public Class MainPanel
     Private Sub ExitApp()
         DrawingWindowModel.Current.FileExitCommand.Execute(Nothing)
     End Sub
+    Private Sub OnExitClick(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
+        ExitApp()
+    End Sub
     Private Sub CustomButtonPlacementBindingHelper(ByVal btn As CustomButton)
-        ' Binds to PopsetPlacement on this window, so each drawing sub-button follows that
+        ' Binds to PopupPlacement on this window, so each drawing sub-button follows that
         ' property when it changes.
-        Dim bind As New Binding("PopsetPlacement")
+        Dim bind As New Binding("PopupPlacement")
         bind.Source = Me
         btn.SetBinding(CustomButton.PlacementProperty, bind)
 
@@ -294,7 +297,7 @@ Partial Public Class MainPanel
 
     End Sub
 
-    Public Sub SetDrawingTool(ByVal enumStocks As DrawingInterface.ToolType)
+    Public Sub SetDrawingTool(ByVal enumStocks As Evdenex.DrawingInterface.ToolType)
         Select Case enumStocks
             Case ToolType.Selection
                 AppState.DrawingBoard.CurrentTool = ToolType.Selection

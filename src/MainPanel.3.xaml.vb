@@ -203,9 +203,9 @@ Partial Class MainPanel
             ' The tip is hidden and the tree shown only when at least one resource set is
             ' registered; with none, the tip stays visible.
             If strLabNames.Count > 0 Then
-                tbResourcesTip.Visibility = Windows.Visibility.Collapsed
-                tvLab.Visibility = Windows.Visibility.Visible
-                customBtnResources.Visibility = Windows.Visibility.Visible
+                tbResourcesTip.Visibility = System.Windows.Visibility.Collapsed
+                tvLab.Visibility = System.Windows.Visibility.Visible
+                customBtnResources.Visibility = System.Windows.Visibility.Visible
             End If
 
 
@@ -344,8 +344,8 @@ Partial Class MainPanel
             Dim regkExtenderList = regk1.OpenSubKey("Software\Evdenex\LabDigExtenderSet")
             Dim strLabNames() As String = regkExtenderList.GetSubKeyNames
             If strLabNames.Count > 0 Then
-                tbLabTip.Visibility = Windows.Visibility.Collapsed
-                customBtnLab.Visibility = Windows.Visibility.Visible
+                tbLabTip.Visibility = System.Windows.Visibility.Collapsed
+                customBtnLab.Visibility = System.Windows.Visibility.Visible
             End If
 
             For index = 0 To strLabNames.Length - 1
@@ -392,6 +392,13 @@ Partial Class MainPanel
             Next
         Catch
         End Try
+    End Sub
+    ''' <summary>
+    ''' Docks extender apps registered while the board runs; docked ones are not added twice.
+    ''' </summary>
+    Private Sub timer_UpdateAppDock_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+        LoadExtender()
+        LoadExtApps()
     End Sub
     Private Sub LoadAppDockByUser()
 
@@ -491,7 +498,7 @@ Partial Class MainPanel
                 ' The old buttons are cleared only when files were found, so an empty folder
                 ' leaves the previous list in place.
                 spTK.Children.Clear()
-                customBtnTK.Visibility = Windows.Visibility.Visible
+                customBtnTK.Visibility = System.Windows.Visibility.Visible
             End If
 
             For Each toughkeyFile In filesOfTKbase

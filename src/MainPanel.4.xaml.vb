@@ -34,7 +34,7 @@ Partial Public Class MainPanel
                 whileSlideOpenOrEnd(True)
             Else
                 helper = Nothing
-                Windows.MessageBox.Show(Application.Current.Resources("AppResources:o[%=74]%o").ToString)
+                System.Windows.MessageBox.Show(Application.Current.Resources("AppResources:o[%=74]%o").ToString)
             End If
 
         Catch ex As Exception
@@ -54,6 +54,8 @@ Partial Public Class MainPanel
         Dim colCount As Integer
         Dim keeper As Object = Nothing
         enuOperaForSlideShowEnd = SlideShowEndOperation.NoOpera
+        ' Paging and closing go to the slide show while it runs.
+        AppState.IsInitialized = isBeforeShow
         If isBeforeShow Then
             keeper = New InputAndShowLayer
             ' Add New Slide Empty Pages
@@ -143,6 +145,19 @@ Partial Public Class MainPanel
             ' released together with PowerPoint.
             helper = Nothing
             GC.Collect()
+        End If
+    End Sub
+
+    Private timerForHideCloseButtonInSlideShowMode As System.Windows.Threading.DispatcherTimer
+
+    ''' <summary>
+    ''' Hides the panel's close button while a show runs; once it has ended the button is back and
+    ''' the timer stops.
+    ''' </summary>
+    Private Sub OnTimerForFadeInOutTick(ByVal sender As Object, ByVal e As System.EventArgs)
+        btnClose.Visibility = If(helper Is Nothing, Visibility.Visible, Visibility.Hidden)
+        If helper Is Nothing Then
+            CType(sender, System.Windows.Threading.DispatcherTimer).Stop()
         End If
     End Sub
 #End Region

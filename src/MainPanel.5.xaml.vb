@@ -206,7 +206,7 @@ Partial Public Class MainPanel
     ''' <remarks></remarks>
     Private Sub SelectResourceBackground(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
         Dim radiobutton As CustomRadioButton = CType(sender, CustomRadioButton)
-        Dim strm As Stream = Application.GetResourceStream(New Uri(CStr(radiobutton.Tag))).Stream()
+        Dim strm As Stream = Application.GetResourceStream(New Uri(CStr(radiobutton.Tag), UriKind.Relative)).Stream()
 
         ' Sized to the whole stream: a length of n gives indices 0 to n−1, and an empty resource
         ' gives an empty array. A stream longer than Integer.MaxValue overflows CInt.
@@ -383,7 +383,7 @@ Partial Public Class MainPanel
     ''' <remarks></remarks>
     Private Sub OnRecordStatusChanged(ByVal sender1 As Object, ByVal e1 As String)
         Me.ccSR.Content = RecordControlPanel
-        Me.spSR.Visibility = Windows.Visibility.Visible
+        Me.spSR.Visibility = System.Windows.Visibility.Visible
         ' e1 must be an integer string, and Integer.Parse throws only after the panel has already
         ' been made visible. The panel is always shown first and is hidden again only for the one
         ' stop code.
@@ -391,7 +391,7 @@ Partial Public Class MainPanel
 
         If e1 = StringResolver.ResolveString(-138123114) Then
 
-            Me.spSR.Visibility = Windows.Visibility.Collapsed
+            Me.spSR.Visibility = System.Windows.Visibility.Collapsed
             Me.ccSR.Content = Nothing
 
         End If
@@ -403,9 +403,9 @@ Partial Public Class MainPanel
         RecordControlPanel.ChangeStatus(Integer.Parse(CStr(e1)))
         If e1 = Integer.Parse(StringResolver.ResolveString(-138123153)) OrElse e1 = Integer.Parse(StringResolver.ResolveString(-138123161)) Then
             Me.ccSR.Content = RecordControlPanel
-            Me.spSR.Visibility = Windows.Visibility.Visible
+            Me.spSR.Visibility = System.Windows.Visibility.Visible
         Else
-            Me.spSR.Visibility = Windows.Visibility.Collapsed
+            Me.spSR.Visibility = System.Windows.Visibility.Collapsed
             Me.ccSR.Content = Nothing
         End If
     End Sub
@@ -446,7 +446,7 @@ Partial Public Class MainPanel
         winRecorder.setCopyData()
         If e = StringResolver.ResolveString(-138123114) Then
 
-            Me.spSR.Visibility = Windows.Visibility.Collapsed
+            Me.spSR.Visibility = System.Windows.Visibility.Collapsed
             Me.ccSR.Content = Nothing
             winRecorder.VisibleByCode()
 

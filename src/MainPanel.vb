@@ -60,7 +60,7 @@ Partial Public Class MainPanel
                 ShowUtilityWindow(strKey, True)
                 Exit Select
             Case Dictionary.FunctionName.Keyboard
-                BoardController.KeyBoardHost.Instance().ShowKeyboard(AppState.ActiveDrawingWindow)
+                BoardController.KeyBoardHost.GetCurrent().ShowKeyboard(AppState.ActiveDrawingWindow)
             Case Dictionary.FunctionName.Searchlight
                 ShowUtilityWindow(strKey, True)
             Case Dictionary.FunctionName.TimeDevice
@@ -119,12 +119,12 @@ Partial Public Class MainPanel
                 win.WindowState = WindowState.Normal
                 win.Width = 300
                 win.Height = 300
-                RandomBox.Setting.Folder = XmlSettings.Instance().GetValue(XmlSettings.KeyOne)
+                RandomBox.Setting.Folder = XmlSettings.GetInstance().GetValue(XmlSettings.KeyOne)
                 ' Every change to the folder is written back to settings straight away, so the
                 ' next window starts with it.
                 AddHandler RandomBox.Setting.PropertyChanged, Sub(s, One)
                                                                   If One.PropertyName = "Folder" Then
-                                                                      XmlSettings.Instance().SetValue(XmlSettings.KeyOne, RandomBox.Setting.Folder)
+                                                                      XmlSettings.GetInstance().SetValue(XmlSettings.KeyOne, RandomBox.Setting.Folder)
                                                                   End If
                                                               End Sub
                 RandomBox.Setting.RandomPeriod = 3
@@ -142,11 +142,11 @@ Partial Public Class MainPanel
                 win.WindowState = WindowState.Normal
                 win.Width = 400
                 win.Height = 150
-                Lottery.TextList = XmlSettings.Instance().GetValue(XmlSettings.KeyTwo)
+                Lottery.TextList = XmlSettings.GetInstance().GetValue(XmlSettings.KeyTwo)
                 Dim intVal As Integer
                 ' Font size comes from settings and falls back to 50 when the value is missing or
                 ' not an integer. For example, "abc" gives 50.
-                If Integer.TryParse(XmlSettings.Instance().GetValue(XmlSettings.KeyThree), intVal) Then
+                If Integer.TryParse(XmlSettings.GetInstance().GetValue(XmlSettings.KeyThree), intVal) Then
                 Else
                     intVal = 50
                 End If
@@ -509,8 +509,8 @@ Partial Public Class MainPanel
     End Sub
 
     Public Sub ScreenCapture()
-        bgImageBytes = SmartStudio.WPFComponent.FavoriteClasses.ScreenShot.GetFullScreenBitmapImageeBytesArray(UserSettings.Instance().GetImageFormat())
-        bgImageUri = SmartStudio.WPFComponent.FileHelper.CacheFilesManager.SaveFileWithHashName(bgImageBytes, AppState.CacheManager.CacheFolder, UserSettings.Instance().GetImageFormat())
+        bgImageBytes = SmartStudio.WPFComponent.FavoriteClasses.ScreenShot.GetFullScreenBitmapImageeBytesArray(UserSettings.GetInstance().GetImageFormat())
+        bgImageUri = SmartStudio.WPFComponent.FileHelper.CacheFilesManager.SaveFileWithHashName(bgImageBytes, AppState.CacheManager.CacheFolder, UserSettings.GetInstance().GetImageFormat())
     End Sub
 
     ''' <summary>
@@ -571,7 +571,7 @@ Partial Public Class MainPanel
         ' on the current thread's dispatcher. If helper is Nothing, nothing happens.
         If AppState.IsInitialized = True Then
             If helper IsNot Nothing Then
-                System.Windows.Threading.Dispatcher.CurrentDispatcher.BeginInvoke(New DeferredAction(AddressOf GoToPreviousSlide))
+                System.Windows.Threading.Dispatcher.CurrentDispatcher.BeginInvoke(New Callback(AddressOf GoToPreviousSlide))
             End If
         Else
             AppState.DrawingBoard.DrawingPapers.GoPrev()
@@ -582,7 +582,7 @@ Partial Public Class MainPanel
     Public Sub Page_Next()
         If AppState.IsInitialized = True Then
             If helper IsNot Nothing Then
-                System.Windows.Threading.Dispatcher.CurrentDispatcher.BeginInvoke(New DeferredAction(AddressOf GoToNextSlide))
+                System.Windows.Threading.Dispatcher.CurrentDispatcher.BeginInvoke(New Callback(AddressOf GoToNextSlide))
             End If
         Else
             AppState.DrawingBoard.DrawingPapers.GoNext()

@@ -62,6 +62,7 @@ Partial Public Class MainPanel
     Private m_MouseHookManager As MouseKeyboardActivityMonitor.MouseHookListener
     Private firstPoint As System.Windows.Point
     Private uptime As Integer
+    Private _contentLoaded As Boolean
 
 #End Region
 
@@ -153,6 +154,8 @@ Partial Public Class MainPanel
     ''' </summary>
     Public Sub New()
         InitializeComponent()
+        AddHandler filetree1.Loaded, AddressOf tabMaterial_Loaded
+        AddHandler CType(AppState.ClipboardData, Evdenex.DrawingLib.Controls.InputAndShowLayer).Flick, AddressOf OnFlick
         PageBinding()
         AddMouseHook()
     End Sub
@@ -189,6 +192,7 @@ Partial Public Class MainPanel
         UiHelpers.BlockAltF4(Me)
         GenLanguageMuenItem()
         Initial()
+        RunAfterWindowLoaded()
         QQ.Header = StringResolver.ResolveString(-138123333)
         AddHandler QQ.Click, AddressOf OnHelpClick
     End Sub
@@ -387,6 +391,11 @@ Partial Public Class MainPanel
         Return rb
 
     End Function
+
+    Private Sub ChooseSTamp1(ByVal filename As String)
+        AppState.DrawingBoard.StampURI = filename
+        SetDrawingTool(ToolType.Stamp)
+    End Sub
 
 #End Region
 

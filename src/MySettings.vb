@@ -6,6 +6,17 @@ End Class
 
 Namespace My
 
+  ''' <summary>
+  ''' The WPF application's resources, read as My.Application.Resources.
+  ''' </summary>
+  Partial Friend Class MyApplication
+    Public ReadOnly Property Resources As System.Windows.ResourceDictionary
+      Get
+        Return System.Windows.Application.Current.Resources
+      End Get
+    End Property
+  End Class
+
   <HideModuleName(), Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
   Friend Module SettingsAccess
 

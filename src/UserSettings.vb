@@ -24,4 +24,43 @@ Public NotInheritable Class UserSettings
 
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
+    ''' <summary>
+    ''' The one shared instance, created on first call.
+    ''' </summary>
+    Public Shared Function GetInstance() As UserSettings
+        If s_instance Is Nothing Then
+            s_instance = New UserSettings()
+        End If
+        Return s_instance
+    End Function
+
+    ''' <summary>
+    ''' Starts the log: trace output from here on goes to name.log in the temp path.
+    ''' </summary>
+    Public Sub LogInit(ByVal name As String)
+        Trace.Listeners.Add(New TextWriterTraceListener(Path.Combine(_tempPath, name & ".log")))
+        Trace.AutoFlush = True
+    End Sub
+
+    ''' <summary>
+    ''' The slide-show layer lies over the slides at screen size, so it does not scale.
+    ''' </summary>
+    Public Function GetScaleType() As Evdenex.DrawingInterface.ScaleType
+        Return Evdenex.DrawingInterface.ScaleType.None
+    End Function
+
+    ''' <summary>
+    ''' The format captures are saved in.
+    ''' </summary>
+    Public Function GetImageFormat() As String
+        Return _defaultName
+    End Function
+
+    ''' <summary>
+    ''' Where an opened package is unpacked: the temp path.
+    ''' </summary>
+    Public Function GetPackageLocation() As String
+        Return _tempPath
+    End Function
+
 End Class

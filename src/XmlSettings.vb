@@ -18,4 +18,48 @@ Partial Public NotInheritable Class XmlSettings
     Private _xmlConfig As SmartStudio.WPFComponent.XML.XmlConfig = Nothing
     Private Shared _registryManager As XmlSettings
 
+    ''' <summary>
+    ''' The one shared instance, created on first call.
+    ''' </summary>
+    Public Shared Function GetInstance() As XmlSettings
+        If _registryManager Is Nothing Then
+            _registryManager = New XmlSettings()
+        End If
+        Return _registryManager
+    End Function
+
+    ''' <summary>
+    ''' Opens the XML file configFile names.
+    ''' </summary>
+    Public Sub InitConfig()
+        _xmlConfig = New SmartStudio.WPFComponent.XML.XmlConfig(configFile)
+    End Sub
+
+    Public Sub LoadConfigFile()
+        _xmlConfig.Load()
+    End Sub
+
+    Public Sub WriteConfigFile()
+        _xmlConfig.Save()
+    End Sub
+
+    Public Function GetValue(ByVal key As String) As String
+        Return _xmlConfig.GetValue(key)
+    End Function
+
+    ''' <summary>
+    ''' Every change is written to the file at once.
+    ''' </summary>
+    Public Sub SetValue(ByVal key As String, ByVal value As String)
+        _xmlConfig.SetValue(key, value)
+        WriteConfigFile()
+    End Sub
+
+    ''' <summary>
+    ''' The user's dock items, as the XML-serialized list stored under key.
+    ''' </summary>
+    Public Function GetAppDockItemList(ByVal key As String) As String
+        Return GetValue(key)
+    End Function
+
 End Class
