@@ -20,10 +20,12 @@ Public NotInheritable Class CommandRouter
   End Sub
 
   ''' <summary>
-  ''' The tray item WriteStickyNotes: brings the board back with its tool panel for writing.
+  ''' The tray item WriteStickyNotes: brings the board back with its tool panel and a blank page to
+  ''' write on.
   ''' </summary>
   Public Shared Sub aag()
     BoardController.GetInstance().SetDisplayMode(BoardArgs.Tool)
+    AppState.MainPanelView.AddPaper2()
   End Sub
 End Class
 

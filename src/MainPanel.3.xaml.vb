@@ -533,7 +533,7 @@ Partial Class MainPanel
         Storyboard.SetTargetProperty(animationOfGrid1Height, New PropertyPath(StackPanel.HeightProperty))
 
         Dim animationOfArrowImage As New DoubleAnimation
-        Storyboard.SetTargetName(animationOfArrowImage, "rtRotate")
+        Storyboard.SetTargetName(animationOfArrowImage, "rotateUp")
         Storyboard.SetTargetProperty(animationOfArrowImage, New PropertyPath(System.Windows.Media.RotateTransform.AngleProperty))
         Dim stb As New Storyboard
         stb.Children.Add(animationOfGrid1Height)

@@ -1,6 +1,6 @@
 Partial Public Class MainPanel
     Inherits System.Windows.Window
-    Implements System.Windows.Markup.IComponentConnector
+    Implements System.Windows.Markup.IComponentConnector, System.Windows.Markup.IStyleConnector
     
     '''<summary>
     '''mnu_Edit_SelectAll 控件。
@@ -944,5 +944,14 @@ Partial Public Class MainPanel
             Return
         End If
         Me._contentLoaded = true
+    End Sub
+    
+    <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Never)>  _
+    Sub System_Windows_Markup_IStyleConnector_Connect(ByVal connectionId As Integer, ByVal target As Object) Implements Global.System.Windows.Markup.IStyleConnector.Connect
+        If (connectionId = 40) Then
+            
+            AddHandler CType(target,System.Windows.Controls.Button).Click, New System.Windows.RoutedEventHandler(AddressOf Me.btnDeletePagen_Click)
+        End If
     End Sub
 End Class

@@ -155,6 +155,9 @@ Partial Public Class MainPanel
     Public Sub New()
         InitializeComponent()
         AddHandler filetree1.Loaded, AddressOf tabMaterial_Loaded
+        For Each utility As CustomRadioButton In spUtilitiesPopupPanel.Children
+            AddHandler utility.Click, AddressOf UtilitiesButton_Click
+        Next
         AddHandler CType(AppState.ClipboardData, Evdenex.DrawingLib.Controls.InputAndShowLayer).Flick, AddressOf OnFlick
         PageBinding()
         AddMouseHook()
