@@ -23,6 +23,17 @@ Public Class AppConfigTests
   End Sub
 
   <Fact>
+  Public Sub SavesTheUrlInANewLineWhenTheFileHasNone()
+    Dim ini = Path.GetTempFileName()
+    File.WriteAllText(ini, "[Settings]" & Environment.NewLine & "IsShowSplash=False")
+    Call New AppConfig(ini).INISetStringValue("http://localhost/res")
+    Dim config As New AppConfig(ini)
+    Assert.Equal("http://localhost/res", config.INIGetStringValue())
+    Assert.False(config.IsShowSplash)
+    File.Delete(ini)
+  End Sub
+
+  <Fact>
   Public Sub MissingFileThrows()
     Assert.Throws(Of FileNotFoundException)(Function() New AppConfig(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())))
   End Sub
