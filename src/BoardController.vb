@@ -160,6 +160,7 @@ Public NotInheritable Class BoardController
         InitializeShapeRecognizer()
         InitNotifyIcon()
         _mainPanel.Show()
+        _mainPanel.IsOpenSetLocationPopupWindow(True)
         If Application._splashScreen IsNot Nothing Then
             Application._splashScreen.Close(New TimeSpan(0))
         End If

@@ -329,9 +329,9 @@ Public Class DrawingWindowModel
                 Case ".pptx"
                     pptPresentation.SaveAs(outputFilename, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLPresentation, Office.MsoTriState.msoTriStateMixed)
                 Case ".pps"
-                    pptPresentation.SaveAs(outputFilename, PowerPoint.PpSaveAsFileType.ppSaveAsPDF, Office.MsoTriState.msoTriStateMixed)
-                Case ".ppsx"
                     pptPresentation.SaveAs(outputFilename, PowerPoint.PpSaveAsFileType.ppSaveAsShow, Office.MsoTriState.msoTriStateMixed)
+                Case ".ppsx"
+                    pptPresentation.SaveAs(outputFilename, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLShow, Office.MsoTriState.msoTriStateMixed)
                 Case ".exe"
                     ' For .exe, the show is first saved as temp.ppax in the application directory.
                     ' CreateSfxFile then works from the SimplePlayer folder, and the temp file is
@@ -530,17 +530,17 @@ Public Class DrawingWindowModel
             Dim FilePath As String = String.Empty
             Dim OpenFileDlg As Win32.OpenFileDialog = New Win32.OpenFileDialog()
 
-            ' The filter follows these values as written: 0 all files, 1 video, 2 audio, 3 photo.
+            ' The filter follows these values as written: 0 all files, 1 photo, 2 audio, 3 video.
             ' Any other value leaves the filter unset. The insert commands pass 1, 2 and 3.
             Select Case mediaType
                 Case 0
                     OpenFileDlg.Filter = "All File (*.*)|*.*"
                 Case 1
-                    OpenFileDlg.Filter = "Video File(*.avi,*.mp4,*.wmv)|*.avi;*.mp4;*.wmv"
+                    OpenFileDlg.Filter = "Photo File(*.jpg,*.png,*.gif,*.bmp)|*.jpg;*.png;*.gif;*.bmp"
                 Case 2
                     OpenFileDlg.Filter = "Audio File(*.wma,*.mp3)|*.wma;*.mp3"
                 Case 3
-                    OpenFileDlg.Filter = "Photo File(*.jpg,*.png,*.gif,*.bmp)|*.jpg;*.png;*.gif;*.bmp"
+                    OpenFileDlg.Filter = "Video File(*.avi,*.mp4,*.wmv)|*.avi;*.mp4;*.wmv"
             End Select
 
             OpenFileDlg.RestoreDirectory = True
@@ -618,7 +618,7 @@ Public Class DrawingWindowModel
         ' Errors from starting the browser are swallowed. SetDisplayMode is skipped when
         ' Process.Start throws.
         Try
-            System.Diagnostics.Process.Start("http://www.vendor.example/en/Service/DownLoadCenter.aspx")
+            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("http://www.vendor.example/en/Service/DownLoadCenter.aspx") With {.UseShellExecute = True})
             BoardController.GetInstance().SetDisplayMode(BoardArgs.Finish)
         Catch ex As Exception
 
@@ -824,9 +824,9 @@ Public Class DrawingWindowModel
             If _editRevSelectedCommand Is Nothing Then
                 _editRevSelectedCommand = New SmartStudio.WPFComponent.Commands.DelegateCommand(
                 Sub()
-                    ' This command runs DeSelectAll and is enabled whenever the current paper has
-                    ' any element.
-                    AppState.DrawingBoard.DeSelectAll()
+                    ' This command runs Inverse and is enabled whenever the current paper has any
+                    ' element.
+                    AppState.DrawingBoard.Inverse()
                 End Sub,
                 Function()
                     Dim elementcount = AppState.DrawingBoard.DrawingPapers.CurrentPaper.CountElements
@@ -842,8 +842,8 @@ Public Class DrawingWindowModel
             If _editUnSelectedCommand Is Nothing Then
                 _editUnSelectedCommand = New SmartStudio.WPFComponent.Commands.DelegateCommand(
                 Sub()
-                    ' This command runs Inverse and is enabled only while something is selected.
-                    AppState.DrawingBoard.Inverse()
+                    ' This command runs DeSelectAll and is enabled only while something is selected.
+                    AppState.DrawingBoard.DeSelectAll()
                 End Sub,
                 Function()
                     Dim selectedcount = AppState.DrawingBoard.DrawingPapers.CurrentPaper.CountSelections

@@ -281,7 +281,7 @@ Partial Class MainPanel
             ModifyLabdigURL()
         Else
             Try
-                Process.Start(strLabdigURL)
+                Process.Start(New ProcessStartInfo(strLabdigURL) With {.UseShellExecute = True})
                 ' The display mode changes only when the launch succeeded; a failed start leaves
                 ' the board as it was.
                 BoardController.GetInstance().SetDisplayMode(BoardArgs.Normal)
@@ -305,7 +305,7 @@ Partial Class MainPanel
         If LabdigDLG.ShowDialog Then
             strLabdigURL = LabdigDLG.URL
             Try
-                Process.Start(strLabdigURL)
+                Process.Start(New ProcessStartInfo(strLabdigURL) With {.UseShellExecute = True})
 
                 ' The URL is saved only after Process.Start succeeds, so a URL that fails to
                 ' launch is not kept.
@@ -541,7 +541,8 @@ Partial Class MainPanel
 
         'Begin Animation
         If isWindowNarrowed Then
-            animationOfGrid1Height.To = sp1.ActualHeight
+            ' Back to the height pinned as the local value when the panel was collapsed.
+            animationOfGrid1Height.To = CDbl(sp1.ReadLocalValue(StackPanel.HeightProperty))
             animationOfGrid1Height.Duration = New Duration(TimeSpan.FromSeconds(0.5))
             animationOfGrid1Height.BeginTime = TimeSpan.FromSeconds(0)
 

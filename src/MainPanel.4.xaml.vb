@@ -89,6 +89,10 @@ Partial Public Class MainPanel
             keeper = PreShowerControl
             PreShowerControl = Nothing
         End If
+        ' The kept layer is the one the window shows and the board draws on.
+        AppState.ActiveDrawingWindow.Content = keeper
+        AppState.ClipboardData = keeper
+        AppState.DrawingBoard = keeper.Canvas
         ' A new timer is created on each call. Every 500 ms tick runs OnTimerForFadeInOutTick.
         timerForHideCloseButtonInSlideShowMode = New System.Windows.Threading.DispatcherTimer
         AddHandler timerForHideCloseButtonInSlideShowMode.Tick, AddressOf OnTimerForFadeInOutTick
@@ -99,6 +103,8 @@ Partial Public Class MainPanel
     Sub helper_SlideShowNextSlide(ByVal page_no As Integer)
         ' Invoke blocks the raising thread until the dispatcher has run the action.
         Application.Current.Dispatcher.Invoke(System.Windows.Threading.DispatcherPriority.Normal, New System.Action(Sub()
+                                                                                                                    ' Page 0 pairs with the first slide.
+                                                                                                                    AppState.DrawingBoard.DrawingPapers.CurrentPageIndex = page_no - 1
 
                                                                                                                     End Sub))
     End Sub

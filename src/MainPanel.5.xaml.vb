@@ -48,7 +48,7 @@ Partial Public Class MainPanel
 
     Private Shared Sub LaunchHelpSite()
         ' Leaves the board in Desktop mode after starting the help page.
-        Process.Start(StringResolver.ResolveString(-138123040))
+        Process.Start(New ProcessStartInfo(StringResolver.ResolveString(-138123040)) With {.UseShellExecute = True})
         BoardController.GetInstance().SetDisplayMode(BoardArgs.Desktop)
     End Sub
 
@@ -797,7 +797,7 @@ Partial Public Class MainPanel
             ' show exits. Any exception skips the remaining steps, including
             ' DisposeSlideShowHelper and whileSlideOpenOrEnd(False), and is only shown in a
             ' message box.
-            If enuOperaForSlideShowEnd = SlideShowEndOperation.SaveAnnotation Then
+            If enuOperaForSlideShowEnd = SlideShowEndOperation.SaveAnnotation OrElse enuOperaForSlideShowEnd = SlideShowEndOperation.SaveAndCloseBoard Then
                 Dim callback As New AnnotationToPPFCallback(AddressOf AddAnnotationImage)
                 AppState.DrawingBoard.ProcessAnnotationToPPF(callback)
                 helper.PPT.SaveAnnotation()

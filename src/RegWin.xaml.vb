@@ -41,7 +41,7 @@ Partial Public Class RegWin
         Try
             ' Starting the link can throw, for example when no handler is registered; any
             ' exception is swallowed here.
-            System.Diagnostics.Process.Start(Me.website.Text)
+            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(Me.website.Text) With {.UseShellExecute = True})
         Catch ex As Exception
 
         End Try

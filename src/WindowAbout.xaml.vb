@@ -13,7 +13,7 @@ Partial Public Class WindowAbout
     Private Sub HyperlinkMouseEnter(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
         Dim s As String = website.Text
         If (s.Length > 0) Then
-            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(s))
+            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(s) With {.UseShellExecute = True})
         End If
         e.Handled = True
         Close()

@@ -6,9 +6,9 @@
 Namespace Microsoft.Office.Core
 
   Public Enum MsoTriState
-    msoTrue = -1
-    msoFalse = 0
-    msoTriStateMixed = -2
+    msoTrue
+    msoFalse
+    msoTriStateMixed
   End Enum
 
 End Namespace
@@ -16,16 +16,16 @@ End Namespace
 Namespace Microsoft.Office.Interop.Word
 
   Public Enum WdOrientation
-    wdOrientLandscape = 1
+    wdOrientLandscape
   End Enum
 
   Public Enum WdGoToItem
-    wdGoToObject = 9
+    wdGoToObject
   End Enum
 
   Public Enum WdSaveFormat
-    wdFormatDocument = 0
-    wdFormatDocumentDefault = 16
+    wdFormatDocument
+    wdFormatDocumentDefault
   End Enum
 
   Public Class Application
@@ -82,10 +82,10 @@ End Namespace
 Namespace Microsoft.Office.Interop.PowerPoint
 
   Public Enum PpSaveAsFileType
-    ppSaveAsPresentation = 1
-    ppSaveAsShow = 7
-    ppSaveAsPDF = 32
-    ppSaveAsOpenXMLPresentation = 24
+    ppSaveAsPresentation
+    ppSaveAsShow
+    ppSaveAsOpenXMLPresentation
+    ppSaveAsOpenXMLShow
   End Enum
 
   Public Class Application
