@@ -41,7 +41,7 @@ Partial Public Class MainPanel
                 Dim Icon As CustomRadioButton = spCustomBG.Children.Item(i)
                 Dim iconBg As PaperBackground = Icon.Tag
                 Select Case bg.Type
-                    Case BgType.Image
+                    Case BgType.Image, BgType.Picture
                         If bg.ImageURIString = iconBg.ImageURIString Then
                             ColorAdded = True
                             spCustomBG.Children.RemoveAt(i)
@@ -76,7 +76,7 @@ Partial Public Class MainPanel
                 rect.Width = 48
                 rect.Height = 36
                 iconButton.Content = rect
-            Case BgType.Image
+            Case BgType.Image, BgType.Picture
 
                 Dim img As New System.Windows.Controls.Image()
                 img.Source = New BitmapImage(New Uri(bg.ImageURIString))
@@ -357,6 +357,8 @@ Partial Public Class MainPanel
                 End If
             Case ToolType.BalckBoard
                 AppState.DrawingBoard.CurrentTool = ToolType.BalckBoard
+            Case ToolType.Stamp, ToolType.ImageFillTool, ToolType.EraseSmall, ToolType.EraseStroke
+                AppState.DrawingBoard.CurrentTool = enumStocks
             Case ToolType.Dash
                 AppState.DrawingBoard.CurrentTool = ToolType.Dash
                 If AppState.DrawingBoard.CurrentTool <> AppState.DrawingBoard.PrevTool Then

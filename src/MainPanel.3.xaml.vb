@@ -84,6 +84,8 @@ Partial Class MainPanel
 #End Region
     Private Sub tabMaterial_Loaded(ByVal sender As Object, _
     ByVal e As System.Windows.RoutedEventArgs)
+        ' The tree sits in a popup, which loads it again on every open: the roots are added once.
+        RemoveHandler filetree1.Loaded, AddressOf tabMaterial_Loaded
         filetree1_AddNodes()
     End Sub
 
@@ -450,6 +452,7 @@ Partial Class MainPanel
                 Dim itemInfo = CType(item.Tag, AppDockItemInfo)
                 Dim psi As New System.Diagnostics.ProcessStartInfo(itemInfo.FileName, itemInfo.Arguments)
                 psi.WorkingDirectory = itemInfo.WorkingDirectory
+                psi.UseShellExecute = True
                 System.Diagnostics.Process.Start(psi)
 
                 ' The mode change is raised only after the process started without an exception.

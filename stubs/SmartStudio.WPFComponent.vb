@@ -162,6 +162,8 @@ Namespace SmartStudio.WPFComponent.FileHelper
     ''' Copies the file sourceFile into folder under its content's hash name; returns the copy's path.
     ''' </summary>
     Public Shared Function SaveFileWithHashName(ByVal sourceFile As String, ByVal folder As String, ByVal extension As String) As String
+      ' A background with no picture (a colour) names no file: it has nothing to cache.
+      If String.IsNullOrEmpty(sourceFile) Then Return sourceFile
       Return SaveFileWithHashName(File.ReadAllBytes(sourceFile), folder, extension)
     End Function
 
