@@ -1,7 +1,7 @@
 ' Stand-in for the Office host programs (Microsoft.Office.Interop.Word, Microsoft.Office.Interop.PowerPoint,
 ' Microsoft.Office.Core): only the members this program calls. No Office program is driven: the
-' documents keep what callers read back, and SaveAs throws, since no Office program is here to write
-' the file.
+' documents keep what callers read back and the pictures added to them, and SaveAs writes the
+' document in its plainest form, a text file of the pictures' file names in order, one a line.
 
 Namespace Microsoft.Office.Core
 
@@ -47,7 +47,7 @@ Namespace Microsoft.Office.Interop.Word
     Public ReadOnly Property InlineShapes As New InlineShapes
 
     Public Sub SaveAs(ByVal fileName As String, ByVal fileFormat As WdSaveFormat)
-      Throw New NotSupportedException()
+      IO.File.WriteAllLines(fileName, InlineShapes.FileNames)
     End Sub
 
     Public Sub Close(ByVal saveChanges As Boolean)
@@ -61,7 +61,10 @@ Namespace Microsoft.Office.Interop.Word
   End Class
 
   Public Class InlineShapes
+    Friend ReadOnly FileNames As New List(Of String)
+
     Public Function AddPicture(ByVal fileName As String) As InlineShape
+      FileNames.Add(fileName)
       Return New InlineShape
     End Function
   End Class
@@ -107,7 +110,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
     Public ReadOnly Property SlideMaster As New Master
 
     Public Sub SaveAs(ByVal fileName As String, ByVal fileFormat As PpSaveAsFileType, ByVal embedTrueTypeFonts As Microsoft.Office.Core.MsoTriState)
-      Throw New NotSupportedException()
+      IO.File.WriteAllLines(fileName, Slides.FileNames)
     End Sub
 
     Public Sub Close()
@@ -138,6 +141,12 @@ Namespace Microsoft.Office.Interop.PowerPoint
   Public Class Slides
     Private ReadOnly _slides As New List(Of Slide)
 
+    Friend ReadOnly Property FileNames As IEnumerable(Of String)
+      Get
+        Return _slides.SelectMany(Function(slide) slide.Shapes.FileNames)
+      End Get
+    End Property
+
     Public ReadOnly Property Count As Integer
       Get
         Return _slides.Count
@@ -156,7 +165,10 @@ Namespace Microsoft.Office.Interop.PowerPoint
   End Class
 
   Public Class Shapes
+    Friend ReadOnly FileNames As New List(Of String)
+
     Public Sub AddPicture(ByVal fileName As String, ByVal linkToFile As Microsoft.Office.Core.MsoTriState, ByVal saveWithDocument As Microsoft.Office.Core.MsoTriState, ByVal left As Single, ByVal top As Single, ByVal width As Single, ByVal height As Single)
+      FileNames.Add(fileName)
     End Sub
   End Class
 
