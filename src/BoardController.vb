@@ -426,6 +426,9 @@ Public NotInheritable Class BoardController
             Case FlowWin.FlowWinAction.Close
                 DrawingWindowModel.Current.FileExitCommand.Execute(Nothing)
 
+            Case FlowWin.FlowWinAction.ROLLCALL
+                _mainPanel.OpenUtilities("Ran0mNum")
+
         End Select
 
 
@@ -450,10 +453,10 @@ Public NotInheritable Class BoardController
         End Function
 
         ''' <summary>
-        ''' Shows the on-screen keyboard, created on first use, owned by owner.
+        ''' Shows the on-screen keyboard, owned by owner; a new one is made once the last one has closed.
         ''' </summary>
         Public Sub ShowKeyboard(ByVal owner As Window)
-            If _keyBoard Is Nothing Then
+            If _keyBoard Is Nothing OrElse _keyBoard.IsLoaded = False Then
                 _keyBoard = New MainKeyBoard
             End If
             _keyBoard.Owner = owner

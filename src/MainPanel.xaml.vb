@@ -158,7 +158,7 @@ Partial Public Class MainPanel
         For Each utility As CustomRadioButton In spUtilitiesPopupPanel.Children
             AddHandler utility.Click, AddressOf UtilitiesButton_Click
         Next
-        For Each preset In custombtnBG.PopupContent.OfType(Of CustomRadioButton)()
+        For Each preset In CType(custombtnBG.PopupContent(0), StackPanel).Children.OfType(Of CustomRadioButton)()
             AddHandler preset.Click, AddressOf BgRadioButton_Click
         Next
         AddHandler CType(AppState.ClipboardData, Evdenex.DrawingLib.Controls.InputAndShowLayer).Flick, AddressOf OnFlick

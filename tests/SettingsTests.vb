@@ -8,6 +8,7 @@ Public Class AppConfigTests
   <Fact>
   Public Sub ReadsTheShippedSettingsFile()
     Dim config As New AppConfig()
+    Assert.Equal("ZaltaRo", config.IsHasMultiTouch)
     Assert.Equal(0, CInt(config.SupportedFeatures))
     Assert.True(config.IsShowSplash)
     Assert.Equal("", config.INIGetStringValue())
