@@ -125,7 +125,7 @@ Public Class CustomButton
         If Me.PopupContent IsNot Nothing Then
             Me.IsPopupOpened = True
         End If
-        Dim parentPanel = Me.Parent
+        Dim parentPanel = VisualTreeHelper.GetParent(Me)
         Dim count = VisualTreeHelper.GetChildrenCount(parentPanel)
         For i As Integer = 0 To count - 1
             Dim child = VisualTreeHelper.GetChild(parentPanel, i)

@@ -147,10 +147,10 @@ Partial Public Class DlgBackgroundSetting
             lbxItem.Tag = pos
             SetPicturePositionComboBox.Items.Add(lbxItem)
         Next
-        ' The handler is attached before index 0 is selected, so that selection already runs
-        ' PictPositionChanged and writes the first position into _bgPaperSetting.
-        AddHandler SetPicturePositionComboBox.SelectionChanged, AddressOf PictPositionChanged
+        ' Index 0 is selected before the handler is attached, so the position that Bg stored
+        ' stays until InitCtrls selects it.
         SetPicturePositionComboBox.SelectedIndex = 0
+        AddHandler SetPicturePositionComboBox.SelectionChanged, AddressOf PictPositionChanged
 
         AddHandler SetBrowseButton.Click, AddressOf DoBrowse
 
@@ -190,17 +190,21 @@ Partial Public Class DlgBackgroundSetting
         ' Path.Combine throws on Nothing, so InitialDirectory must be set before Browse is used.
         ad.InitialDirectory = System.IO.Path.Combine(InitialDirectory, "Assets\PaperBg")
         If ad.ShowDialog() Then
-            _filename = ad.FileName
-            Dim imgBitmap = New BitmapImage
-            imgBitmap.BeginInit()
-            imgBitmap.UriSource = New Uri(_filename)
-            imgBitmap.EndInit()
-            imgBitmap.Freeze()
-            ' The picture is re-encoded as JPEG into the cache folder. The stored URI points to
-            ' that cached file, not the file the user picked.
-            _bgPaperSetting.ImageURIString = CacheFilesManager.SaveFileWithHashName(ScreenShot.BitmapSourceToByteArray(ScreenShot.StandardizeBitmapImage(imgBitmap), ".jpg"), AppState.CacheManager.CacheFolder, ".jpg")
-            _bgPaperSetting.Type = BgType.Picture
-            InitBackground()
+            ' A file that is no image leaves the background as it was.
+            Try
+                _filename = ad.FileName
+                Dim imgBitmap = New BitmapImage
+                imgBitmap.BeginInit()
+                imgBitmap.UriSource = New Uri(_filename)
+                imgBitmap.EndInit()
+                imgBitmap.Freeze()
+                ' The picture is re-encoded as JPEG into the cache folder. The stored URI points to
+                ' that cached file, not the file the user picked.
+                _bgPaperSetting.ImageURIString = CacheFilesManager.SaveFileWithHashName(ScreenShot.BitmapSourceToByteArray(ScreenShot.StandardizeBitmapImage(imgBitmap), ".jpg"), AppState.CacheManager.CacheFolder, ".jpg")
+                _bgPaperSetting.Type = BgType.Picture
+                InitBackground()
+            Catch
+            End Try
         End If
     End Sub
 

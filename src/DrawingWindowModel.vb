@@ -242,10 +242,10 @@ Public Class DrawingWindowModel
             wordDoc = wordApp.Documents.Add
 
             ' Pages are landscape and sized from SystemParameters' primary screen width and
-            ' height, the same values used for PowerPoint slides.
+            ' height, turned from 96 units an inch into Word's 72 points an inch.
             wordDoc.PageSetup.Orientation = Word.WdOrientation.wdOrientLandscape
-            wordDoc.PageSetup.PageWidth = SystemParameters.PrimaryScreenWidth
-            wordDoc.PageSetup.PageHeight = SystemParameters.PrimaryScreenHeight
+            wordDoc.PageSetup.PageWidth = SystemParameters.PrimaryScreenWidth * 72 / 96
+            wordDoc.PageSetup.PageHeight = SystemParameters.PrimaryScreenHeight * 72 / 96
 
             Dim index As Integer = 0
             For Each image As String In arrImagefiles
@@ -334,11 +334,11 @@ Public Class DrawingWindowModel
                     pptPresentation.SaveAs(outputFilename, PowerPoint.PpSaveAsFileType.ppSaveAsOpenXMLShow, Office.MsoTriState.msoTriStateMixed)
                 Case ".exe"
                     ' For .exe, the show is first saved as temp.ppax in the application directory.
-                    ' CreateSfxFile then works from the SimplePlayer folder, and the temp file is
+                    ' CreateSfxFile then packs it from the SimplePlayer folder, and the temp file is
                     ' removed after the Office cleanup below.
                     fromPPAX = IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "temp.ppax")
                     pptPresentation.SaveAs(fromPPAX, PowerPoint.PpSaveAsFileType.ppSaveAsShow, Office.MsoTriState.msoTriStateMixed)
-                    CreateSfxFile(outputFilename)
+                    CreateSfxFile(fromPPAX, outputFilename)
             End Select
 
             bln = True
@@ -383,7 +383,7 @@ Public Class DrawingWindowModel
         Return bln
     End Function
 
-    Private Sub CreateSfxFile(ByVal filename As String)
+    Private Sub CreateSfxFile(ByVal showFile As String, ByVal filename As String)
         '设置启动信息
         Dim info As New System.Diagnostics.ProcessStartInfo()
 
@@ -406,20 +406,22 @@ Public Class DrawingWindowModel
 
         '无窗口模式执行winrar命令
         Dim FileNameWithoutExt As String = System.IO.Path.GetFileNameWithoutExtension(filename)
-        Dim ExeName As String = "temp.exe"
         Dim rarName As String = FileNameWithoutExt & ".rar"
         ' The lines are sent to cmd in this order: change to the SimplePlayer folder under the
-        ' application directory, join Player.sfx, the archive and ConfigFile byte-for-byte into
-        ' temp.exe, call winrar on the archive, delete the archive, and exit.
+        ' application directory, pack the show into the archive with winrar and wait for it, join
+        ' Player.sfx, the archive and ConfigFile byte-for-byte into the chosen file, delete the
+        ' archive, and exit.
         writer.WriteLine("cd /d " & System.AppDomain.CurrentDomain.BaseDirectory & "SimplePlayer\")
-        writer.WriteLine(String.Format("copy /b Player.sfx + ""{0}"" + ConfigFile {1}", rarName, ExeName))
-        writer.WriteLine(String.Format("winrar a -r -ep -m5 ""{0}"" ""{1}""", rarName, filename))
+        writer.WriteLine(String.Format("start """" /wait winrar a -r -ep -m5 ""{0}"" ""{1}""", rarName, showFile))
+        writer.WriteLine(String.Format("copy /b Player.sfx + ""{0}"" + ConfigFile ""{1}""", rarName, filename))
         writer.WriteLine(String.Format("del /f /q ""{0}""", rarName))
         writer.WriteLine("exit")
 
-        ' This waits at most one second and then returns whether or not cmd has finished. Save2PPT
-        ' then goes on and deletes temp.ppax.
-        pro.WaitForExit(1000)
+        ' cmd's output is read to its end, so a full pipe cannot stall it, and Save2PPT deletes
+        ' temp.ppax only after cmd has finished.
+        reader.ReadToEnd()
+        pro.WaitForExit()
+        pro.Close()
     End Sub
 
 

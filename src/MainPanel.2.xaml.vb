@@ -414,7 +414,7 @@ Partial Public Class MainPanel
                 BoardController.GetInstance().GetShapeRecognizer().RecognitionType = IAExtender.RecognitionTypeEnum.Text
 
             Case ToolType.TextRecognition
-                AppState.DrawingBoard.CurrentTool = ToolType.AddImageFile
+                AppState.DrawingBoard.CurrentTool = ToolType.TextRecognition
                 BoardController.GetInstance().GetShapeRecognizer().RecognitionType = IAExtender.RecognitionTypeEnum.Text
             Case ToolType.Recognition
                 AppState.DrawingBoard.CurrentTool = ToolType.Recognition
@@ -582,8 +582,9 @@ Partial Public Class MainPanel
     End Function
 
     Private Function getXamlThumbnail(ByVal filename As String) As ImageSource
-        ' Callers check File.Exists first; FileMode.Open throws when the file is missing.
-        Using fs = New FileStream(filename, FileMode.Open)
+        ' Callers check File.Exists first; FileMode.Open throws when the file is missing. Read
+        ' access is enough, so a write-protected install folder still loads.
+        Using fs = New FileStream(filename, FileMode.Open, FileAccess.Read)
             Dim bmpWidth = 50
             Dim bmpHeight = 50
             Dim bmpSize = New Size(bmpWidth, bmpHeight)

@@ -32,7 +32,7 @@ Partial Class MainPanel
             Case "CustomImage"
                 Dim openImageDialog As New OpenFileDialog
                 openImageDialog.Title = CStr(Application.Current.Resources("mnuSetBGCustomImage"))
-                openImageDialog.Filter = "JPG|*.jpg,*.jpeg|PNG|*.png|BMP|*.bmp|GIF|*.gif"
+                openImageDialog.Filter = "JPG|*.jpg;*.jpeg|PNG|*.png|BMP|*.bmp|GIF|*.gif"
                 Dim dr = openImageDialog.ShowDialog
                 If dr = True Then
                     Try

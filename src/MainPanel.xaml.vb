@@ -231,8 +231,7 @@ Partial Public Class MainPanel
         'in order to distingush different kind of brushes
         Dim strCandidateExtNames() As String = New String(3) {".jpg", ".jpeg", ".bmp", ".png"}
 
-        ' ArrayList.Contains compares strings exactly, including case. A file ending in ".PNG" or
-        ' ".JPG" is not listed.
+        ' Extensions are compared in lower case, so ".PNG" and ".JPG" are listed too.
         Dim arrBrushPics As New ArrayList(strCandidateExtNames)
         ' The More button stays available even when the Brushes folder is missing or empty.
         AddHandler btnTextureBrushMore.Click, AddressOf PickTextureFile
@@ -247,7 +246,7 @@ Partial Public Class MainPanel
                 If intTextureBrushCounter >= 5 Then
                     Exit For
                 End If
-                If arrBrushPics.Contains(fi.Extension) Then
+                If arrBrushPics.Contains(fi.Extension.ToLower()) Then
                     addTextureBrushIconButton(fi.FullName)
                     intTextureBrushCounter += 1
                 End If
@@ -263,7 +262,7 @@ Partial Public Class MainPanel
                 If intStampCounter >= 5 Then
                     Exit For
                 End If
-                If arrBrushPics.Contains(fi.Extension) Then
+                If arrBrushPics.Contains(fi.Extension.ToLower()) Then
                     addStampIconButton(fi.FullName)
                     intStampCounter += 1
                 End If
@@ -282,7 +281,7 @@ Partial Public Class MainPanel
                 If intBackgroundCounter >= 5 Then
                     Exit For
                 End If
-                If arrBrushPics.Contains(fi.Extension) Then
+                If arrBrushPics.Contains(fi.Extension.ToLower()) Then
                     Dim pbBackground As New Evdenex.DrawingInterface.PaperBackground
                     pbBackground.Type = Evdenex.DrawingInterface.BgType.IMAGE
                     pbBackground.Opacity = 1

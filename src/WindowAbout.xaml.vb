@@ -73,7 +73,7 @@ Partial Public Class WindowAbout
         Dim recordVersion = PadVersion(GetVersonInfoFromRegistry("Software\Evdenex\EvdenexRecord", "Version"))
         Dim miniVersion = PadVersion(GetVersonInfoFromRegistry("Software\Evdenex\EvdenexIAControlMini", "Version"))
 
-        Return String.Format("<VERSION_INFO><SOFTWARE>{0}</SOFTWARE><BAK_VERSION><EvdenexAir>{1}</EvdenexAir><EvdenexOCX>{2}</EvdenexOCX><EvdenexRecord>{3}</EvdenexRecord><EvdenexIAMini>{4}</EvdenexIAMini></BAK_VERSION></VERSION_INFO>",
+        Return String.Format("<VERSION_INFO><SOFTWARE>{0}</SOFTWARE><BAK_VERSION><EvdenexAir>{4}</EvdenexAir><EvdenexOCX>{1}.{2}.{3}</EvdenexOCX><EvdenexRecord>{5}</EvdenexRecord><EvdenexIAMini>{6}</EvdenexIAMini></BAK_VERSION></VERSION_INFO>",
                              AppState.LastSavePath, verionInfo, buildVersion, revisionVersion, airVersion, recordVersion, miniVersion)
     End Function
 
