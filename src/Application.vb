@@ -32,7 +32,7 @@ Public NotInheritable Class Application
       Return
     End If
     _contentLoaded = True
-    Dim resourceLocater As New System.Uri("/ZaltaRo;component/Class1.xaml", System.UriKind.Relative)
+    Dim resourceLocater As New System.Uri("/ZaltaRo;component/ApplicationResources.xaml", System.UriKind.Relative)
 
     System.Windows.Application.LoadComponent(Me, resourceLocater)
   End Sub
