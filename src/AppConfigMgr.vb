@@ -30,7 +30,7 @@ Partial Public NotInheritable Class AppConfig
     ''' <summary>
     ''' The product name shown in the registration dialog's title.
     ''' </summary>
-    Public ReadOnly Property IsHasMultiTouch As String
+    Public ReadOnly Property ProductName As String
         Get
             Return GetValue("IsHasMultiTouch")
         End Get

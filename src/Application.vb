@@ -72,10 +72,10 @@ Public NotInheritable Class Application
     ' check.
     Try
       oSao = New AppConfig
-      AppState.CurrentFileName = oSao.IsHasMultiTouch
+      AppState.ProductName = oSao.ProductName
       AppState.PageIndex = CInt(oSao.SupportedFeatures)
       ' Major.Minor.Build of this assembly, e.g. 1.3.0 for version 1.3.0.0.
-      AppState.LastSavePath = String.Format("{0}.{1}.{2}", System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Major, System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Minor, System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Build)
+      AppState.ProductVersion = String.Format("{0}.{1}.{2}", System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Major, System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Minor, System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Build)
       MustShowSplashScreen = oSao.IsShowSplash
     Catch MyEx As Exception
       MessageBox.Show(MyEx.Message, System.Windows.Application.Current.Resources("Windows_Error").ToString())

@@ -24,7 +24,7 @@ Public NotInheritable Class BoardController
     Private _flowWin As FlowWin
     Private _mainPanelState As BoardArgs = BoardArgs.Tool
     Private _flowIconLocation As Point
-    Private _isApplicationShutDown As Boolean = False
+    Private _isSuspended As Boolean = False
     Private _ShapeRecognition As IAExtender.ShapeRecognition
     Private _showShapeTimer As DispatcherTimer
     Private _notifyIcon As System.Windows.Forms.NotifyIcon
@@ -42,11 +42,11 @@ Public NotInheritable Class BoardController
     ''' When true, Tool mode skips adding a paper and resetting the tool.
     ''' </summary>
     Public Function IsSuspended() As Boolean
-        Return _isApplicationShutDown
+        Return _isSuspended
     End Function
 
     Public Sub SetSuspended(ByVal value As Boolean)
-        _isApplicationShutDown = value
+        _isSuspended = value
     End Sub
 
     ''' <summary>
@@ -75,7 +75,7 @@ Public NotInheritable Class BoardController
     End Sub
 
     Public Sub InitializeShapeRecognizer()
-        _ShapeRecognition = New ShapeRecognition(AppState.ClipboardData.InkCanvas)
+        _ShapeRecognition = New ShapeRecognition(AppState.DrawingLayer.InkCanvas)
         AddHandler _ShapeRecognition.ShapeRecognized, AddressOf ShapeRecognized
         AddHandler _ShapeRecognition.WordsRecognized,
             Sub(sender As Object, words As String)
@@ -148,8 +148,8 @@ Public NotInheritable Class BoardController
     ''' </summary>
     Public Sub Initialize()
         AppState.CacheManager = New SmartStudio.WPFComponent.FileHelper.CacheFilesManager()
-        AppState.ClipboardData = New Evdenex.DrawingLib.Controls.InputAndShowLayer()
-        AppState.DrawingBoard = AppState.ClipboardData.Canvas
+        AppState.DrawingLayer = New Evdenex.DrawingLib.Controls.InputAndShowLayer()
+        AppState.DrawingBoard = AppState.DrawingLayer.Canvas
         AppState.DrawingBoard.DrawingPapers.AddPaper()
         ' The first paper shows the captured screen, so the window opens as FullScreen.
         GetDrawingWindow().WinState = DrawingWindow.WinStateEnum.FullScreen
@@ -168,7 +168,7 @@ Public NotInheritable Class BoardController
 
     Private Function GetDrawingWindow() As DrawingWindow
         AppState.ActiveDrawingWindow = New DrawingWindow
-        AppState.ActiveDrawingWindow.Content = AppState.ClipboardData
+        AppState.ActiveDrawingWindow.Content = AppState.DrawingLayer
         ' Owned windows follow the drawing window's visibility.
         AddHandler AppState.ActiveDrawingWindow.IsVisibleChanged, Sub()
                                                                       For Each win As Window In AppState.ActiveDrawingWindow.OwnedWindows
@@ -257,7 +257,7 @@ Public NotInheritable Class BoardController
         newContextMenu.Items.Add(CStr(Application.Current.Resources("FlowIcon")), Nothing, Sub() SetDisplayMode(BoardArgs.Tool))
         newContextMenu.Items.Add("-")
 
-        newContextMenu.Items.Add(CStr(Application.Current.Resources("WriteStickyNotes")), Nothing, Sub() CommandRouter.aag())
+        newContextMenu.Items.Add(CStr(Application.Current.Resources("WriteStickyNotes")), Nothing, Sub() CommandRouter.WriteStickyNotes())
 
         newContextMenu.Items.Add(CStr(Application.Current.Resources("ExitDonNote")), Nothing, Sub() DrawingWindowModel.Current.FileExitCommand.Execute(Nothing))
         '图标的上下文菜单，类似于右键
@@ -330,9 +330,9 @@ Public NotInheritable Class BoardController
                             Exit For
                         End If
                     Next win
-                    ' A paper is added only while the app is not shutting down and not yet
-                    ' initialized.
-                    If Not _isApplicationShutDown AndAlso Not AppState.IsInitialized AndAlso _mainPanel IsNot Nothing Then _
+                    ' A paper is added only while the controller is not suspended and no slide
+                    ' show runs.
+                    If Not _isSuspended AndAlso Not AppState.IsSlideShowRunning AndAlso _mainPanel IsNot Nothing Then _
                        _mainPanel.AddPaper()
                 End If
 
@@ -342,7 +342,7 @@ Public NotInheritable Class BoardController
                     If oldState = BoardArgs.Flow Then
                         _mainPanel.setWindowPositionByFlowIconPoint(_flowIconLocation)
                         ' SelectedTool is applied last, so it is the tool left active.
-                        If Not _isApplicationShutDown Then
+                        If Not _isSuspended Then
                             _mainPanel.SetDrawingTool(ToolbarViewModel.RadiationTool)
                             _mainPanel.SetDrawingTool(ToolbarViewModel.SelectedTool)
                         End If

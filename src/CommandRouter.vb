@@ -23,9 +23,9 @@ Public NotInheritable Class CommandRouter
   ''' The tray item WriteStickyNotes: brings the board back with its tool panel and a blank page to
   ''' write on.
   ''' </summary>
-  Public Shared Sub aag()
+  Public Shared Sub WriteStickyNotes()
     BoardController.GetInstance().SetDisplayMode(BoardArgs.Tool)
-    AppState.MainPanelView.AddPaper2()
+    AppState.MainPanelView.AddBlankPaper()
   End Sub
 End Class
 

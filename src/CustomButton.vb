@@ -119,7 +119,7 @@ Public Class CustomButton
     ''' Runs on click and on hover. It opens this popup and closes every unpinned sibling, so only
     ''' this popup and pinned siblings stay open.
     ''' </summary>
-    Private Sub OnChildButtonIsPinnedChanged()
+    Private Sub OpenPopupAndCloseSiblings()
         ' PopupContent is Nothing only if a caller replaces the list, so an empty list still opens
         ' the popup.
         If Me.PopupContent IsNot Nothing Then
@@ -140,21 +140,21 @@ Public Class CustomButton
         Next
     End Sub
 
-    Private _customButton As CustomButton
+    Private _parentCustomButton As CustomButton
     Public Property ParentCustomButton As CustomButton
         Get
-            Return _customButton
+            Return _parentCustomButton
         End Get
         Set(v As CustomButton)
             ' Detach from the old parent first, so a reassignment never leaves the handler on two
             ' parents or attached twice.
-            If _customButton IsNot Nothing Then
-                RemoveHandler _customButton.IsPinnedChanged, AddressOf OnChildButtonIsPinnedChanged
-                _customButton = Nothing
+            If _parentCustomButton IsNot Nothing Then
+                RemoveHandler _parentCustomButton.IsPinnedChanged, AddressOf OnChildButtonIsPinnedChanged
+                _parentCustomButton = Nothing
             End If
-            _customButton = v
-            If _customButton IsNot Nothing Then
-                AddHandler _customButton.IsPinnedChanged, AddressOf OnChildButtonIsPinnedChanged
+            _parentCustomButton = v
+            If _parentCustomButton IsNot Nothing Then
+                AddHandler _parentCustomButton.IsPinnedChanged, AddressOf OnChildButtonIsPinnedChanged
             End If
         End Set
     End Property
@@ -167,24 +167,24 @@ Public Class CustomButton
             Me.IsPinned = False
         End If
     End Sub
-    Public Sub RaiseEvent1()
+    Public Sub RaiseIsPinnedChanged()
         RaiseEvent IsPinnedChanged(Me, Me.IsPinned)
     End Sub
 
     Protected Overrides Sub OnClick()
         MyBase.OnClick()
-        OnChildButtonIsPinnedChanged()
+        OpenPopupAndCloseSiblings()
     End Sub
     Protected Overrides Sub OnMouseEnter(ByVal e As MouseEventArgs)
         MyBase.OnMouseEnter(e)
         If Me.IsShowPopupOnMouseOver Then
-            OnChildButtonIsPinnedChanged()
+            OpenPopupAndCloseSiblings()
         End If
     End Sub
     Private Shared Sub OnIsPinnedChanged(ByVal d As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
         Dim btn As CustomButton = d
         If e.OldValue <> e.NewValue Then
-            CType(btn, CustomButton).RaiseEvent1()
+            CType(btn, CustomButton).RaiseIsPinnedChanged()
         End If
 
 

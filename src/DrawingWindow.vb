@@ -1,5 +1,5 @@
 ''' <summary>
-''' The window that holds the drawing layer (AppState.ClipboardData). WinState is set before Show:
+''' The window that holds the drawing layer (AppState.DrawingLayer). WinState is set before Show:
 ''' a Note window is see-through over the desktop, a FullScreen one is opaque.
 ''' </summary>
 Public Class DrawingWindow

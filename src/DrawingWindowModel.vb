@@ -169,7 +169,7 @@ Public Class DrawingWindowModel
         FileName = String.Empty
     End Sub
 
-    Private Sub File_SaveAs2()
+    Private Sub File_SaveAsOfficeDocument()
         Dim FilePath As String = String.Empty
         Dim saveAsFileDlg As Win32.SaveFileDialog = New Win32.SaveFileDialog()
         saveAsFileDlg.DefaultExt = ".doc"
@@ -675,8 +675,9 @@ Public Class DrawingWindowModel
     Public ReadOnly Property FileSaveAsCommand() As System.Windows.Input.ICommand
         Get
             If _fileSaveAsCommand Is Nothing Then
-                ' Save As runs File_SaveAs2, the Word and PowerPoint export, not File_SaveAs.
-                _fileSaveAsCommand = New SmartStudio.WPFComponent.Commands.DelegateCommand(New Action(AddressOf File_SaveAs2))
+                ' Save As runs File_SaveAsOfficeDocument, the Word and PowerPoint export, not
+                ' File_SaveAs.
+                _fileSaveAsCommand = New SmartStudio.WPFComponent.Commands.DelegateCommand(New Action(AddressOf File_SaveAsOfficeDocument))
             End If
             Return _fileSaveAsCommand
         End Get

@@ -10,7 +10,7 @@ Friend Class LegacyAppController
     ''' <summary>
     ''' Bound to SendMessageA, so each call waits until the helper window handles the message.
     ''' </summary>
-    Private Declare Function PostMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     Private Shared ReadOnly s_KMPath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "KM\VirtualMouse.exe")
     Private Shared m_Hwnd As Integer = 0
 
@@ -22,28 +22,28 @@ Friend Class LegacyAppController
 
     Public Shared Sub CloseWindow()
         If m_Hwnd > 0 Then
-            PostMessage(m_Hwnd, &HBDC, &H4B3, 0)
+            SendMessage(m_Hwnd, &HBDC, &H4B3, 0)
         End If
     End Sub
 
     Public Shared Function ShowLegacyWindow() As Integer
-        Return KMMouseMove(&HBDC, &H4B0, 0)
+        Return SendKMMessage(&HBDC, &H4B0, 0)
     End Function
 
     Public Shared Function HideLegacyWindow() As Integer
-        Return KMMouseMove(&HBDC, &H4B1, 0)
+        Return SendKMMessage(&HBDC, &H4B1, 0)
     End Function
 
     ''' <summary>
     ''' Relaunches and re-finds the window on every call; returns -1 when no window is found.
     ''' </summary>
-    Private Shared Function KMMouseMove(ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    Private Shared Function SendKMMessage(ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
         LaunchAndFindWindow()
         If m_Hwnd = 0 Then
             Return -1
         End If
 
-        Return PostMessage(m_Hwnd, wMsg, wParam, lParam)
+        Return SendMessage(m_Hwnd, wMsg, wParam, lParam)
     End Function
 
     Private Shared Sub CloseKMProcess(ByVal procPath As String)

@@ -419,13 +419,13 @@ Partial Public Class MainPanel
     ''' <remarks></remarks>
     Private Sub OnScreenShotCaptured(ByVal sender As Object, ByVal source As System.Windows.Media.Imaging.BitmapSource, ByVal rect As Rect, ByVal isCloseSender As Boolean)
         Dim bytesRet As Byte() = ScreenShot.BitmapSourceToByteArray(source, StringResolver.ResolveString(-138120881))
-        Dim md5 As String = FileHelper.CacheFilesManager.SaveFileWithHashName(bytesRet, AppState.CacheManager.CacheFolder, StringResolver.ResolveString(-138120881))
+        Dim cachedFile As String = FileHelper.CacheFilesManager.SaveFileWithHashName(bytesRet, AppState.CacheManager.CacheFolder, StringResolver.ResolveString(-138120881))
 
         ' The inserted image sits 50 right and 50 down from the captured area. For example, a
         ' capture at (100,200) is inserted at (150,250).
         rect.X += 50
         rect.Y += 50
-        DrawingWindowModel.Current.Insert(md5, rect)
+        DrawingWindowModel.Current.Insert(cachedFile, rect)
 
         If isCloseSender = True Then
             Me.SetDrawingTool(ToolType.Selection)
@@ -477,11 +477,11 @@ Partial Public Class MainPanel
         End If
 
         Dim bytesRet As Byte() = ScreenShot.BitmapSourceToByteArray(bitmap, imgprovider)
-        Dim md5 As String = FileHelper.CacheFilesManager.SaveFileWithHashName(bytesRet, AppState.CacheManager.CacheFolder, imgprovider)
+        Dim cachedFile As String = FileHelper.CacheFilesManager.SaveFileWithHashName(bytesRet, AppState.CacheManager.CacheFolder, imgprovider)
 
         Dim pageRectNew = AppState.DrawingBoard.DrawingPapers.CurrentPaper.NormalizeRect(pageRect)
         ' New Uri needs an absolute path or URI; a relative result throws UriFormatException.
-        AppState.DrawingBoard.DrawingPapers.CurrentPaper.InsertImage(New System.Uri(md5), pageRectNew)
+        AppState.DrawingBoard.DrawingPapers.CurrentPaper.InsertImage(New System.Uri(cachedFile), pageRectNew)
 
         ' The display mode is switched back to Normal only when it differs, with the controller
         ' suspended around the change.
@@ -726,7 +726,7 @@ Partial Public Class MainPanel
                 items.Add(info)
             End If
         Next
-        XmlSettings.GetInstance().SetValue(XmlSettings.KeyFour, SmartStudio.WPFComponent.FavoriteClasses.Serialization.XmlSerialize(Of List(Of AppDockItemInfo))(items))
+        XmlSettings.GetInstance().SetValue(XmlSettings.AppDockItemsKey, SmartStudio.WPFComponent.FavoriteClasses.Serialization.XmlSerialize(Of List(Of AppDockItemInfo))(items))
     End Sub
 
     Private Sub OnLaunchToolkitClick(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)

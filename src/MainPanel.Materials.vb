@@ -189,10 +189,10 @@ Partial Class MainPanel
     End Sub
     Private Sub getDMTInfoArray()
         Try
-            Dim xkmDMTV As New SessionStore
-            xkmDMTV.Get_XKM_DMT_Array_Info(AppState.PageIndex)
-            arrayDMT = xkmDMTV.recvDMTInfo()
-            xkmDMTV = Nothing
+            Dim store As New SessionStore
+            store.Get_XKM_DMT_Array_Info(AppState.PageIndex)
+            arrayDMT = store.recvDMTInfo()
+            store = Nothing
         Catch ex As Exception
         End Try
     End Sub
@@ -332,10 +332,10 @@ Partial Class MainPanel
     End Sub
     Private Sub getFZInfoArray()
         Try
-            Dim xkmDMTV As New SessionStore
-            xkmDMTV.Get_XKM_DMT_Array_Info(AppState.PageIndex)
-            arrayFZ = xkmDMTV.recvFZInfo()
-            xkmDMTV = Nothing
+            Dim store As New SessionStore
+            store.Get_XKM_DMT_Array_Info(AppState.PageIndex)
+            arrayFZ = store.recvFZInfo()
+            store = Nothing
         Catch ex As Exception
         End Try
 
@@ -408,7 +408,7 @@ Partial Class MainPanel
         Try
             ' The user's dock is stored as an XML-serialized List(Of AppDockItemInfo); a missing
             ' or malformed list leaves the dock with only the registry entries.
-            Dim strList = XmlSettings.GetInstance().GetAppDockItemList(XmlSettings.KeyFour)
+            Dim strList = XmlSettings.GetInstance().GetAppDockItemList(XmlSettings.AppDockItemsKey)
             If Not String.IsNullOrEmpty(strList) Then
                 Dim items = Serialization.XmlDeserialize(Of List(Of AppDockItemInfo))(strList)
                 If items IsNot Nothing Then
@@ -621,7 +621,7 @@ Partial Class MainPanel
         End If
 
     End Sub
-    Private Sub GenLanguageMuenItem()
+    Private Sub GenLanguageMenuItems()
 
         Dim total = LocalizationManager.GetInstance().GetCultureMap().Count
         ' Item i pairs Keys(i), the culture key kept in Tag, with Values(i), the displayed name.

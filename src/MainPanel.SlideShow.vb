@@ -55,7 +55,7 @@ Partial Public Class MainPanel
         Dim keeper As Object = Nothing
         enuOperaForSlideShowEnd = SlideShowEndOperation.NoOpera
         ' Paging and closing go to the slide show while it runs.
-        AppState.IsInitialized = isBeforeShow
+        AppState.IsSlideShowRunning = isBeforeShow
         If isBeforeShow Then
             keeper = New InputAndShowLayer
             ' Add New Slide Empty Pages
@@ -91,11 +91,11 @@ Partial Public Class MainPanel
         End If
         ' The kept layer is the one the window shows and the board draws on.
         AppState.ActiveDrawingWindow.Content = keeper
-        AppState.ClipboardData = keeper
+        AppState.DrawingLayer = keeper
         AppState.DrawingBoard = keeper.Canvas
-        ' A new timer is created on each call. Every 500 ms tick runs OnTimerForFadeInOutTick.
+        ' A new timer is created on each call. Every 500 ms tick runs OnCloseButtonTimerTick.
         timerForHideCloseButtonInSlideShowMode = New System.Windows.Threading.DispatcherTimer
-        AddHandler timerForHideCloseButtonInSlideShowMode.Tick, AddressOf OnTimerForFadeInOutTick
+        AddHandler timerForHideCloseButtonInSlideShowMode.Tick, AddressOf OnCloseButtonTimerTick
         timerForHideCloseButtonInSlideShowMode.Interval = TimeSpan.FromMilliseconds(500)
         timerForHideCloseButtonInSlideShowMode.Start()
     End Sub
@@ -134,9 +134,8 @@ Partial Public Class MainPanel
 
     End Sub
     Private Sub EndSlideShow()
-        ' No prompt unless the application has finished starting and a slide show helper
-        ' exists.
-        If AppState.IsInitialized AndAlso Not helper Is Nothing Then
+        ' No prompt unless a slide show runs and its helper exists.
+        If AppState.IsSlideShowRunning AndAlso Not helper Is Nothing Then
             ProcessSaveAnnotation()
         End If
     End Sub
@@ -160,7 +159,7 @@ Partial Public Class MainPanel
     ''' Hides the panel's close button while a show runs; once it has ended the button is back and
     ''' the timer stops.
     ''' </summary>
-    Private Sub OnTimerForFadeInOutTick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnCloseButtonTimerTick(ByVal sender As Object, ByVal e As System.EventArgs)
         btnClose.Visibility = If(helper Is Nothing, Visibility.Visible, Visibility.Hidden)
         If helper Is Nothing Then
             CType(sender, System.Windows.Threading.DispatcherTimer).Stop()

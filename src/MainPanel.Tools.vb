@@ -211,10 +211,10 @@ Partial Public Class MainPanel
         RaiseWinModeChanged(BoardArgs.FlowBar)
     End Sub
     Private Sub RaiseWinModeChanged(ByVal mode As BoardArgs)
-        ' While a board is initialized, the save prompt takes the place of the mode change. Cancel
+        ' While a slide show runs, the save prompt takes the place of the mode change. Cancel
         ' leaves the board as it is, and neither No nor Yes raises WinModeChanged from this
         ' branch.
-        If AppState.IsInitialized Then
+        If AppState.IsSlideShowRunning Then
             ' 3 + 256 is Yes/No/Cancel with the second button (No) as default. The "白板" argument
             ' fills the placeholder in the SavePrompt resource.
             Select Case MsgBox(String.Format(Application.Current.Resources.Item("SavePrompt").ToString, "白板"), 3 + 256, Application.Current.Resources.Item("Title").ToString)
@@ -297,8 +297,8 @@ Partial Public Class MainPanel
 
     End Sub
 
-    Public Sub SetDrawingTool(ByVal enumStocks As Evdenex.DrawingInterface.ToolType)
-        Select Case enumStocks
+    Public Sub SetDrawingTool(ByVal tool As Evdenex.DrawingInterface.ToolType)
+        Select Case tool
             Case ToolType.Selection
                 AppState.DrawingBoard.CurrentTool = ToolType.Selection
             Case ToolType.Hand
@@ -358,7 +358,7 @@ Partial Public Class MainPanel
             Case ToolType.BalckBoard
                 AppState.DrawingBoard.CurrentTool = ToolType.BalckBoard
             Case ToolType.Stamp, ToolType.ImageFillTool, ToolType.EraseSmall, ToolType.EraseStroke
-                AppState.DrawingBoard.CurrentTool = enumStocks
+                AppState.DrawingBoard.CurrentTool = tool
             Case ToolType.Dash
                 AppState.DrawingBoard.CurrentTool = ToolType.Dash
                 If AppState.DrawingBoard.CurrentTool <> AppState.DrawingBoard.PrevTool Then
@@ -495,13 +495,13 @@ Partial Public Class MainPanel
     ''' </summary>
     Private Function LoadDrawingFiles(ByVal ctl As Evdenex.Res.FileLocationHelper.Catalog, ByVal parentPanel As StackPanel, ByVal parentCustomButton As CustomButton) As Integer
         If ctl.CatalogList IsNot Nothing Then
-            For Each Celemnt In ctl.CatalogList
+            For Each subCatalog In ctl.CatalogList
                 Dim subButton As New CustomButton
                 subButton.ParentCustomButton = parentCustomButton
                 subButton.IsShowPin = True
-                subButton.Text = Celemnt.Text
-                If Celemnt.Icon <> String.Empty Then
-                    Dim fullname As String = RelativePathToFullPath(strDrawingPath, Celemnt.Icon)
+                subButton.Text = subCatalog.Text
+                If subCatalog.Icon <> String.Empty Then
+                    Dim fullname As String = RelativePathToFullPath(strDrawingPath, subCatalog.Icon)
                     If File.Exists(fullname) Then
                         Dim bmpIcon As BitmapImage = New BitmapImage(New Uri(fullname))
                         ' Frozen bitmaps are immutable and can be shared across threads.
@@ -514,7 +514,7 @@ Partial Public Class MainPanel
                 subButton.PopupContent.Add(splitbuttonPopup)
                 CustomButtonPlacementBindingHelper(subButton)
 
-                Dim itemCount As Integer = LoadDrawingFiles(Celemnt, splitbuttonPopup, subButton)
+                Dim itemCount As Integer = LoadDrawingFiles(subCatalog, splitbuttonPopup, subButton)
                 ' A sub-catalog that produced no buttons (no existing files at any depth) is not
                 ' added, so empty menus never appear.
                 If itemCount > 0 Then

@@ -39,7 +39,7 @@ End Enum
 ''' </summary>
 Public NotInheritable Class ReginConst
     Public Const DrawingToolMouse As String = "Selection"
-    Public Const DrawingToolRedo As String = "Brush"
+    Public Const DrawingToolBrush As String = "Brush"
 End Class
 
 ''' <summary>
@@ -48,7 +48,7 @@ End Class
 ''' </summary>
 Public NotInheritable Class ToolbarViewModel
     Public Shared ReadOnly RadiationTool As String = ReginConst.DrawingToolMouse
-    Public Shared ReadOnly SelectedTool As String = ReginConst.DrawingToolRedo
+    Public Shared ReadOnly SelectedTool As String = ReginConst.DrawingToolBrush
 End Class
 
 #Region " EnumCommandString "

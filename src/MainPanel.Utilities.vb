@@ -119,12 +119,12 @@ Partial Public Class MainPanel
                 win.WindowState = WindowState.Normal
                 win.Width = 300
                 win.Height = 300
-                RandomBox.Setting.Folder = XmlSettings.GetInstance().GetValue(XmlSettings.KeyOne)
+                RandomBox.Setting.Folder = XmlSettings.GetInstance().GetValue(XmlSettings.RandomBoxFolderKey)
                 ' Every change to the folder is written back to settings straight away, so the
                 ' next window starts with it.
                 AddHandler RandomBox.Setting.PropertyChanged, Sub(s, One)
                                                                   If One.PropertyName = "Folder" Then
-                                                                      XmlSettings.GetInstance().SetValue(XmlSettings.KeyOne, RandomBox.Setting.Folder)
+                                                                      XmlSettings.GetInstance().SetValue(XmlSettings.RandomBoxFolderKey, RandomBox.Setting.Folder)
                                                                   End If
                                                               End Sub
                 RandomBox.Setting.RandomPeriod = 3
@@ -142,11 +142,11 @@ Partial Public Class MainPanel
                 win.WindowState = WindowState.Normal
                 win.Width = 400
                 win.Height = 150
-                Lottery.TextList = XmlSettings.GetInstance().GetValue(XmlSettings.KeyTwo)
+                Lottery.TextList = XmlSettings.GetInstance().GetValue(XmlSettings.LotteryTextKey)
                 Dim intVal As Integer
                 ' Font size comes from settings and falls back to 50 when the value is missing or
                 ' not an integer. For example, "abc" gives 50.
-                If Integer.TryParse(XmlSettings.GetInstance().GetValue(XmlSettings.KeyThree), intVal) Then
+                If Integer.TryParse(XmlSettings.GetInstance().GetValue(XmlSettings.LotteryFontSizeKey), intVal) Then
                 Else
                     intVal = 50
                 End If
@@ -286,28 +286,28 @@ Partial Public Class MainPanel
                 win.Owner = AppState.ActiveDrawingWindow
                 win.Show()
             Case Dictionary.FunctionName.RulerFor30
-                Dim contol = New RulerAndTriangle()
-                contol.Shape = ShapeEnum.RulerFor30
-                AddHandler contol.DrawingCompleted, AddressOf OnLineDrawn
-                utilities = contol
+                Dim control = New RulerAndTriangle()
+                control.Shape = ShapeEnum.RulerFor30
+                AddHandler control.DrawingCompleted, AddressOf OnLineDrawn
+                utilities = control
                 utilities.Margin = New Thickness(300, 300, 0, 0)
                 Dim win As Window = NewUtilityWindow(utilities, UtilityType)
                 win.Owner = AppState.ActiveDrawingWindow
                 win.Show()
             Case Dictionary.FunctionName.RulerFor0_45_Refrigeration
-                Dim contol = New RulerAndTriangle()
-                contol.Shape = ShapeEnum.RulerFor45
-                AddHandler contol.DrawingCompleted, AddressOf OnLineDrawnAtAngle
-                utilities = contol
+                Dim control = New RulerAndTriangle()
+                control.Shape = ShapeEnum.RulerFor45
+                AddHandler control.DrawingCompleted, AddressOf OnLineDrawnAtAngle
+                utilities = control
                 utilities.Margin = New Thickness(300, 300, 0, 0)
                 Dim win As Window = NewUtilityWindow(utilities, UtilityType)
                 win.Owner = AppState.ActiveDrawingWindow
                 win.Show()
             ' This key opens the compasses tool, not a ruler.
             Case Dictionary.FunctionName.RulerFor60_90_Protection
-                Dim contol = New Compasses()
-                AddHandler contol.DrawingComplete, AddressOf OnPathShapeDrawn
-                utilities = contol
+                Dim control = New Compasses()
+                AddHandler control.DrawingComplete, AddressOf OnPathShapeDrawn
+                utilities = control
                 utilities.Margin = New Thickness(300, 300, 0, 0)
                 Dim win As Window = NewUtilityWindow(utilities, UtilityType)
                 win.Owner = AppState.ActiveDrawingWindow
@@ -505,7 +505,7 @@ Partial Public Class MainPanel
     End Sub
 
     Private Sub btnPageAdd_Click(sender As Object, e As RoutedEventArgs)
-        AddPaper2()
+        AddBlankPaper()
     End Sub
 
     Public Sub ScreenCapture()
@@ -517,7 +517,7 @@ Partial Public Class MainPanel
     ''' Replaces the current paper's background with the image from the last ScreenCapture call.
     ''' ScreenCapture must run first, or bgImageUri is not set.
     ''' </summary>
-    Public Sub AddPaper1()
+    Public Sub InitFirstPaper()
 
         Dim bg = New PaperBackground()
         bg.Type = BgType.Image
@@ -531,7 +531,7 @@ Partial Public Class MainPanel
         AppState.ActiveDrawingWindow.Show()
         Me.Owner = AppState.ActiveDrawingWindow
         SetDrawingTool(ReginConst.DrawingToolMouse)
-        SetDrawingTool(ReginConst.DrawingToolRedo)
+        SetDrawingTool(ReginConst.DrawingToolBrush)
 
     End Sub
 
@@ -551,10 +551,10 @@ Partial Public Class MainPanel
         AppState.DrawingBoard.DrawingPapers.AddPaper(SystemParameters.PrimaryScreenWidth, SystemParameters.PrimaryScreenHeight, bg)
     End Sub
 
-    Public Sub AddPaper2()
-        ' A blank white paper is added only when AppState.IsInitialized is False. Otherwise this
-        ' call does nothing.
-        If AppState.IsInitialized Then
+    Public Sub AddBlankPaper()
+        ' A blank white paper is added only while no slide show runs. Otherwise this call does
+        ' nothing.
+        If AppState.IsSlideShowRunning Then
         Else
             Dim bg = New PaperBackground()
             bg.Type = BgType.Color
@@ -567,9 +567,9 @@ Partial Public Class MainPanel
     End Sub
 
     Public Sub Page_Prev()
-        ' When AppState.IsInitialized is True, paging moves between slides through helper, queued
-        ' on the current thread's dispatcher. If helper is Nothing, nothing happens.
-        If AppState.IsInitialized = True Then
+        ' While a slide show runs, paging moves between slides through helper, queued on the
+        ' current thread's dispatcher. If helper is Nothing, nothing happens.
+        If AppState.IsSlideShowRunning = True Then
             If helper IsNot Nothing Then
                 System.Windows.Threading.Dispatcher.CurrentDispatcher.BeginInvoke(New Callback(AddressOf GoToPreviousSlide))
             End If
@@ -580,7 +580,7 @@ Partial Public Class MainPanel
     End Sub
 
     Public Sub Page_Next()
-        If AppState.IsInitialized = True Then
+        If AppState.IsSlideShowRunning = True Then
             If helper IsNot Nothing Then
                 System.Windows.Threading.Dispatcher.CurrentDispatcher.BeginInvoke(New Callback(AddressOf GoToNextSlide))
             End If

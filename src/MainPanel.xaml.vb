@@ -161,7 +161,7 @@ Partial Public Class MainPanel
         For Each preset In CType(custombtnBG.PopupContent(0), StackPanel).Children.OfType(Of CustomRadioButton)()
             AddHandler preset.Click, AddressOf BgRadioButton_Click
         Next
-        AddHandler CType(AppState.ClipboardData, Evdenex.DrawingLib.Controls.InputAndShowLayer).Flick, AddressOf OnFlick
+        AddHandler CType(AppState.DrawingLayer, Evdenex.DrawingLib.Controls.InputAndShowLayer).Flick, AddressOf OnFlick
         PageBinding()
         AddMouseHook()
     End Sub
@@ -196,7 +196,7 @@ Partial Public Class MainPanel
 
     Private Sub MainPanel_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles MyBase.Loaded
         UiHelpers.BlockAltF4(Me)
-        GenLanguageMuenItem()
+        GenLanguageMenuItems()
         Initial()
         RunAfterWindowLoaded()
         QQ.Header = StringResolver.ResolveString(-138123333)
@@ -205,7 +205,7 @@ Partial Public Class MainPanel
 
     Private Sub Initial()
         setWindowStartUpLocation()
-        AddPaper1()
+        InitFirstPaper()
         ' Default pen for the first page: blue, 4 units thick.
         AppState.DrawingBoard.StrokeColor = Colors.Blue
         AppState.DrawingBoard.StrokeThickness = 4
@@ -390,14 +390,14 @@ Partial Public Class MainPanel
         ' The lambda captures this call's filename, so each button always picks the stamp it was
         ' created for.
         AddHandler rb.Click, Sub(sender As Object, e As RoutedEventArgs)
-                                 ChooseSTamp1(filename)
+                                 ChooseStamp(filename)
                              End Sub
         spStamp.Children.Insert(0, rb)
         Return rb
 
     End Function
 
-    Private Sub ChooseSTamp1(ByVal filename As String)
+    Private Sub ChooseStamp(ByVal filename As String)
         AppState.DrawingBoard.StampURI = filename
         SetDrawingTool(ToolType.Stamp)
     End Sub

@@ -11,7 +11,7 @@ Partial Public Class RegWin
         Me.txtTZM.Text = reg.EncodeHardware()
         Me.txtTZM.Focus()
         Me.txtTZM.SelectAll()
-        Me.Title = String.Format(CType(Application.Current.Resources("lanReg"), String), AppState.CurrentFileName, AppState.LastSavePath)
+        Me.Title = String.Format(CType(Application.Current.Resources("lanReg"), String), AppState.ProductName, AppState.ProductVersion)
     End Sub
 
     Private Sub BtnReg_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnReg.Click

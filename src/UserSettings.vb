@@ -9,7 +9,7 @@ Public NotInheritable Class UserSettings
     ''' The temp path is read once, when the single instance is constructed.
     ''' </summary>
     Private _tempPath As String = Path.GetTempPath()
-    Private _defaultName As String = StringResolver.ResolveString(-138120881)
+    Private _imageFormat As String = StringResolver.ResolveString(-138120881)
     Private _lastFile As String = String.Empty
     Private _autoSave As Boolean = False
     Private _interval As Double = 10
@@ -53,7 +53,7 @@ Public NotInheritable Class UserSettings
     ''' The format captures are saved in.
     ''' </summary>
     Public Function GetImageFormat() As String
-        Return _defaultName
+        Return _imageFormat
     End Function
 
     ''' <summary>

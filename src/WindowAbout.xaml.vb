@@ -10,7 +10,7 @@ Partial Public Class WindowAbout
     ''' Opens the link only when it is non-empty, then marks the click handled and closes the window
     ''' either way.
     ''' </summary>
-    Private Sub HyperlinkMouseEnter(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
+    Private Sub GotoWebSite(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
         Dim s As String = website.Text
         If (s.Length > 0) Then
             System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(s) With {.UseShellExecute = True})
@@ -51,12 +51,12 @@ Partial Public Class WindowAbout
                 lab.Tag = filepath
                 lab.Cursor = Input.Cursors.Hand
                 lab.Foreground = Brushes.Blue
-                AddHandler lab.MouseLeftButtonDown, AddressOf txtVerionInfo_PreviewMouseLeftButtonDown
+                AddHandler lab.MouseLeftButtonDown, AddressOf ShowChangeLog
                 sp.Children.Add(lab)
 
                 If hasSelect = False Then
                     ' Called directly with Nothing arguments; the handler uses only the sender.
-                    txtVerionInfo_PreviewMouseLeftButtonDown(lab, Nothing)
+                    ShowChangeLog(lab, Nothing)
                     hasSelect = True
                 End If
 
@@ -74,7 +74,7 @@ Partial Public Class WindowAbout
         Dim miniVersion = PadVersion(GetVersonInfoFromRegistry("Software\Evdenex\EvdenexIAControlMini", "Version"))
 
         Return String.Format("<VERSION_INFO><SOFTWARE>{0}</SOFTWARE><BAK_VERSION><EvdenexAir>{4}</EvdenexAir><EvdenexOCX>{1}.{2}.{3}</EvdenexOCX><EvdenexRecord>{5}</EvdenexRecord><EvdenexIAMini>{6}</EvdenexIAMini></BAK_VERSION></VERSION_INFO>",
-                             AppState.LastSavePath, verionInfo, buildVersion, revisionVersion, airVersion, recordVersion, miniVersion)
+                             AppState.ProductVersion, verionInfo, buildVersion, revisionVersion, airVersion, recordVersion, miniVersion)
     End Function
 
     Private Function PadVersion(ByVal version As String) As String
@@ -99,7 +99,7 @@ Partial Public Class WindowAbout
         Return version
     End Function
 
-    Private Sub txtVerionInfo_PreviewMouseLeftButtonDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
+    Private Sub ShowChangeLog(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
         Try
             Dim lab = CType(sender, Label)
             ' Any read error is swallowed and leaves the history box unchanged.

@@ -9,23 +9,23 @@ Partial Public NotInheritable Class XmlSettings
     End Sub
 
 
-    Public ReadOnly Shared KeyOne As String = "PenStyles"
-    Public ReadOnly Shared KeyTwo As String = "AssiStyles"
-    Public ReadOnly Shared KeyThree As String = "LineStyles"
-    Public ReadOnly Shared KeyFour As String = "FontStyles"
+    Public ReadOnly Shared RandomBoxFolderKey As String = "PenStyles"
+    Public ReadOnly Shared LotteryTextKey As String = "AssiStyles"
+    Public ReadOnly Shared LotteryFontSizeKey As String = "LineStyles"
+    Public ReadOnly Shared AppDockItemsKey As String = "FontStyles"
 
     Private configFile As String 'configuration file
     Private _xmlConfig As SmartStudio.WPFComponent.XML.XmlConfig = Nothing
-    Private Shared _registryManager As XmlSettings
+    Private Shared _instance As XmlSettings
 
     ''' <summary>
     ''' The one shared instance, created on first call.
     ''' </summary>
     Public Shared Function GetInstance() As XmlSettings
-        If _registryManager Is Nothing Then
-            _registryManager = New XmlSettings()
+        If _instance Is Nothing Then
+            _instance = New XmlSettings()
         End If
-        Return _registryManager
+        Return _instance
     End Function
 
     ''' <summary>

@@ -17,7 +17,7 @@ Public Class BoardTests
 
   <Fact>
   Public Sub AppliedToolNamesAreToolTypes()
-    For Each name In {ReginConst.DrawingToolMouse, ReginConst.DrawingToolRedo, ToolbarViewModel.RadiationTool, ToolbarViewModel.SelectedTool}
+    For Each name In {ReginConst.DrawingToolMouse, ReginConst.DrawingToolBrush, ToolbarViewModel.RadiationTool, ToolbarViewModel.SelectedTool}
       Assert.True([Enum].IsDefined(GetType(ToolType), name), name)
     Next
   End Sub

@@ -8,7 +8,7 @@ Public Class AppConfigTests
   <Fact>
   Public Sub ReadsTheShippedSettingsFile()
     Dim config As New AppConfig()
-    Assert.Equal("ZaltaRo", config.IsHasMultiTouch)
+    Assert.Equal("ZaltaRo", config.ProductName)
     Assert.Equal(0, CInt(config.SupportedFeatures))
     Assert.True(config.IsShowSplash)
     Assert.Equal("", config.INIGetStringValue())
@@ -44,10 +44,10 @@ Public Class XmlSettingsTests
   <Fact>
   Public Sub ValueIsWrittenToItsFileAndReadBackFromIt()
     Dim cfg = Path.Combine(AppContext.BaseDirectory, "Core\cfg.xml")
-    XmlSettings.GetInstance().SetValue(XmlSettings.KeyThree, "42")
+    XmlSettings.GetInstance().SetValue(XmlSettings.LotteryFontSizeKey, "42")
     File.WriteAllText(cfg, File.ReadAllText(cfg).Replace("42", "43"))
     XmlSettings.GetInstance().LoadConfigFile()
-    Assert.Equal("43", XmlSettings.GetInstance().GetValue(XmlSettings.KeyThree))
+    Assert.Equal("43", XmlSettings.GetInstance().GetValue(XmlSettings.LotteryFontSizeKey))
   End Sub
 End Class
 
