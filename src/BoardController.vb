@@ -87,7 +87,6 @@ Public NotInheritable Class BoardController
                     ' Replacing the timer means every new batch of words restarts a two-second
                     ' wait, so only the last batch is applied. Stopping the old timer keeps its
                     ' Tick, which holds the earlier words, from ever firing.
-                    _showShapeTimer = Nothing
                     _showShapeTimer = New DispatcherTimer()
                     _showShapeTimer.Interval = TimeSpan.FromSeconds(2)
                     AddHandler _showShapeTimer.Tick,
@@ -236,7 +235,6 @@ Public NotInheritable Class BoardController
             win.Owner = AppState.ActiveDrawingWindow
             win.Activate()
         Next win
-        list = Nothing
     End Sub
 
     Private Function GetFlowWin() As FlowWin

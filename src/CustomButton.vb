@@ -150,7 +150,6 @@ Public Class CustomButton
             ' parents or attached twice.
             If _parentCustomButton IsNot Nothing Then
                 RemoveHandler _parentCustomButton.IsPinnedChanged, AddressOf OnChildButtonIsPinnedChanged
-                _parentCustomButton = Nothing
             End If
             _parentCustomButton = v
             If _parentCustomButton IsNot Nothing Then
@@ -184,7 +183,7 @@ Public Class CustomButton
     Private Shared Sub OnIsPinnedChanged(ByVal d As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
         Dim btn As CustomButton = d
         If e.OldValue <> e.NewValue Then
-            CType(btn, CustomButton).RaiseIsPinnedChanged()
+            btn.RaiseIsPinnedChanged()
         End If
 
 

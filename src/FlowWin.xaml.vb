@@ -17,12 +17,12 @@ Partial Public Class FlowWin
         PICCLOSE = ZoomOut
     End Enum
 
-#Region "ŁŘîô"
+#Region "Events"
     Public Event FlowWinEvent As FlowWinHandler
 #End Region
     Private isDragging As Boolean
     ''' <summary>
-    ''' λÖĂ
+    ''' The window's top-left corner on the screen.
     ''' </summary>
     Public Property Position() As Point
         Get
@@ -43,7 +43,7 @@ Partial Public Class FlowWin
         Me.DragMove()
     End Sub
 
-#Region "ÓŇĽü"
+#Region "Context menu"
     Private Sub RollCallMenuItem_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         RaiseEvent FlowWinEvent(Me, FlowWinAction.ROLLCALL)
     End Sub

@@ -125,7 +125,7 @@ Partial Public Class MainPanel
     ''' <remarks></remarks>
     Private Sub ShowBackgroundSettings(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
         Dim bgDialog As New ZaltaRo.DlgBackgroundSetting()
-        bgDialog.Owner = CType(Me, Window)
+        bgDialog.Owner = Me
         bgDialog.InitialDirectory = strExtraPath
 
 
@@ -400,7 +400,7 @@ Partial Public Class MainPanel
     Private Sub OnRecordStatusCode(ByVal e1 As Integer)
         ' Passes e1 through unchanged. The panel shows for exactly two status codes; any other
         ' code hides it and detaches the content.
-        RecordControlPanel.ChangeStatus(Integer.Parse(CStr(e1)))
+        RecordControlPanel.ChangeStatus(e1)
         If e1 = Integer.Parse(StringResolver.ResolveString(-138123153)) OrElse e1 = Integer.Parse(StringResolver.ResolveString(-138123161)) Then
             Me.ccSR.Content = RecordControlPanel
             Me.spSR.Visibility = System.Windows.Visibility.Visible
@@ -649,7 +649,6 @@ Partial Public Class MainPanel
         If Not mFrame Is Nothing Then
             mFrame.Source = Nothing
             mFrame.Navigate(CObj(String.Empty))
-            mFrame = Nothing
         End If
     End Sub
 #End Region

@@ -25,9 +25,7 @@ Partial Class MainPanel
                 AppState.DrawingBoard.DrawingPapers.CurrentPaper.BG = preset
             Case "BGTransparent"
                 preset.Type = BgType.SolidColor
-                ' Alpha 0 makes the background fully transparent; the white RGB has no visible
-                ' effect.
-                preset.ColorString = System.Windows.Media.Color.FromArgb(0, 255, 255, 255).ToString()
+                preset.ColorString = Colors.Transparent.ToString()
                 AppState.DrawingBoard.DrawingPapers.CurrentPaper.BG = preset
             Case "CustomImage"
                 Dim openImageDialog As New OpenFileDialog
@@ -49,11 +47,11 @@ Partial Class MainPanel
                 End If
             Case "BGOption"
                 preset.Type = BgType.MsftOffice
-                preset.ColorString = Color.FromRgb(255, 255, 255).ToString()
+                preset.ColorString = Colors.White.ToString()
                 AppState.DrawingBoard.DrawingPapers.CurrentPaper.BG = preset
             Case "BGOption2"
                 preset.Type = BgType.MsftOffice
-                preset.ColorString = Color.FromRgb(0, 0, 0).ToString()
+                preset.ColorString = Colors.Black.ToString()
                 AppState.DrawingBoard.DrawingPapers.CurrentPaper.BG = preset
             Case "BGOption3"
                 preset.Type = BgType.MsftOffice
@@ -192,7 +190,6 @@ Partial Class MainPanel
             Dim store As New SessionStore
             store.Get_XKM_DMT_Array_Info(AppState.PageIndex)
             arrayDMT = store.recvDMTInfo()
-            store = Nothing
         Catch ex As Exception
         End Try
     End Sub
@@ -291,7 +288,6 @@ Partial Class MainPanel
             End Try
 
         End If
-        IniFile = Nothing
     End Sub
 
     Private Sub Modify_LabdigURL(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
@@ -316,7 +312,6 @@ Partial Class MainPanel
             Catch
             End Try
         End If
-        IniFile = Nothing
     End Sub
 #End Region
 
@@ -335,7 +330,6 @@ Partial Class MainPanel
             Dim store As New SessionStore
             store.Get_XKM_DMT_Array_Info(AppState.PageIndex)
             arrayFZ = store.recvFZInfo()
-            store = Nothing
         Catch ex As Exception
         End Try
 
@@ -594,7 +588,7 @@ Partial Class MainPanel
         If PopupPlacement = Primitives.PlacementMode.Right Then
             ' This aligns the panel's right edge with the right edge of the primary screen; for
             ' example, a width of 1920 and a panel of 120 give a Left of 1800.
-            Me.Left = (SystemParameters.PrimaryScreenWidth - ActualWidth) * 1
+            Me.Left = SystemParameters.PrimaryScreenWidth - ActualWidth
         Else
             ' This keeps a 10-pixel margin from the left edge of the screen.
             Me.Left = 10

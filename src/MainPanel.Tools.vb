@@ -31,7 +31,6 @@ Partial Public Class MainPanel
         ' Left unassigned, tempColor is the default Color (all channels 0, fully transparent). It
         ' is the fallback fill when the colour string converts to Nothing.
         Dim tempColor As System.Windows.Media.Color
-        Dim ColorAdded As Boolean = False
         'Remove Icon if it exists
 
         For i = 0 To spCustomBG.Children.Count
@@ -43,14 +42,12 @@ Partial Public Class MainPanel
                 Select Case bg.Type
                     Case BgType.Image, BgType.Picture
                         If bg.ImageURIString = iconBg.ImageURIString Then
-                            ColorAdded = True
                             spCustomBG.Children.RemoveAt(i)
 
                             Exit For
                         End If
                     Case BgType.Color
                         If bg.ColorString = iconBg.ColorString Then
-                            ColorAdded = True
                             spCustomBG.Children.RemoveAt(i)
 
                             Exit For
@@ -215,9 +212,9 @@ Partial Public Class MainPanel
         ' leaves the board as it is, and neither No nor Yes raises WinModeChanged from this
         ' branch.
         If AppState.IsSlideShowRunning Then
-            ' 3 + 256 is Yes/No/Cancel with the second button (No) as default. The "白板" argument
-            ' fills the placeholder in the SavePrompt resource.
-            Select Case MsgBox(String.Format(Application.Current.Resources.Item("SavePrompt").ToString, "白板"), 3 + 256, Application.Current.Resources.Item("Title").ToString)
+            ' No is the default button. The "白板" argument fills the placeholder in the SavePrompt
+            ' resource.
+            Select Case MsgBox(String.Format(Application.Current.Resources.Item("SavePrompt").ToString, "白板"), MsgBoxStyle.YesNoCancel Or MsgBoxStyle.DefaultButton2, Application.Current.Resources.Item("Title").ToString)
                 Case MsgBoxResult.Cancel
 
                 Case MsgBoxResult.No
@@ -610,9 +607,8 @@ Partial Public Class MainPanel
         ' Unchecked at once so the button acts as a one-shot command, not a lasting selection in
         ' its group.
         btn.IsChecked = False
-        Dim item As System.Windows.Controls.RadioButton = sender
-        If item IsNot Nothing Then
-            Dim strCategryID As String = item.Tag.ToString()
+        If btn IsNot Nothing Then
+            Dim strCategryID As String = btn.Tag.ToString()
             OpenUtilities(strCategryID)
         End If
 

@@ -236,7 +236,7 @@ Partial Public Class MainPanel
                 AddHandler CropPanel.ImageCropped, AddressOf OnImageCropped
                 AddHandler CropPanel.CustomEvent, AddressOf OnCropperEvent
 
-                CropPanel.Imgsrc = (SmartStudio.WPFComponent.FavoriteClasses.ScreenShot.GetFullScreenBitmapImage("Utility\Screenshot\ScreenShotTemp.jpg"))
+                CropPanel.Imgsrc = SmartStudio.WPFComponent.FavoriteClasses.ScreenShot.GetFullScreenBitmapImage("Utility\Screenshot\ScreenShotTemp.jpg")
                 Dim win As Window = NewUtilityWindow(CropPanel, UtilityType)
                 ' Places the cropper 200 to the left of this panel and clamps only the left edge.
                 ' For example, Left = 150 gives -50, which is clamped to 0.
@@ -279,7 +279,7 @@ Partial Public Class MainPanel
                 Return
             Case Dictionary.FunctionName.Protractor
                 Dim controlPanel = New Protractor()
-                AddHandler CType(controlPanel, Protractor).DrawingComplete, AddressOf OnGeometryDrawn
+                AddHandler controlPanel.DrawingComplete, AddressOf OnGeometryDrawn
                 utilities = controlPanel
                 utilities.Margin = New Thickness(300, 300, 0, 0)
                 Dim win As Window = NewUtilityWindow(utilities, UtilityType)

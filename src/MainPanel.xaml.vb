@@ -180,9 +180,7 @@ Partial Public Class MainPanel
 
     Public Property PopupPlacement() As PlacementMode
         Get
-            ' GetValue returns a boxed PlacementMode. It is converted to Integer and then
-            ' implicitly back to the enum, so the value stays the same.
-            Return CInt(Me.GetValue(PopupPlacementProperty))
+            Return CType(Me.GetValue(PopupPlacementProperty), PlacementMode)
         End Get
         Set(ByVal value As PlacementMode)
             Me.SetValue(PopupPlacementProperty, value)
@@ -311,7 +309,6 @@ Partial Public Class MainPanel
         Dim img As Image
 
         '删除原有的同名按钮
-        Dim find As Boolean = False
         ' Removes any earlier button for the same file, so adding a file again moves it to the
         ' front instead of duplicating it. Children that are not CustomRadioButton throw on the
         ' cast, and the Catch skips them.
@@ -319,7 +316,6 @@ Partial Public Class MainPanel
             Try
                 rb = spTextureBrush.Children(i)
                 If rb.Tag = filename Then
-                    find = True
                     ' Exit right after the removal. Only the first match is removed, and the
                     ' indices shift after RemoveAt.
                     spTextureBrush.Children.RemoveAt(i)
@@ -358,14 +354,12 @@ Partial Public Class MainPanel
         Dim img As Image
 
         '删除原有的同名按钮
-        Dim find As Boolean = False
         ' Same de-duplication as for texture brushes: a re-added stamp file replaces its old
         ' button and moves to the front.
         For i As Integer = 0 To spStamp.Children.Count
             Try
                 rb = spStamp.Children(i)
                 If rb.Tag = filename Then
-                    find = True
                     spStamp.Children.RemoveAt(i)
                     Exit For
                 End If
