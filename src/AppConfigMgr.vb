@@ -54,7 +54,7 @@ Partial Public NotInheritable Class AppConfig
     ''' <summary>
     ''' The resource-centre URL; empty when none is stored.
     ''' </summary>
-    Public Function INIGetStringValue() As String
+    Public Function GetLabdigURL() As String
         Return GetValue("LabdigURL")
     End Function
 
@@ -62,7 +62,7 @@ Partial Public NotInheritable Class AppConfig
     ''' Stores the resource-centre URL in its line, or in a new line when the file has none, and
     ''' writes the file back.
     ''' </summary>
-    Public Sub INISetStringValue(ByVal url As String)
+    Public Sub SetLabdigURL(ByVal url As String)
         Dim lines As New List(Of String)(configContent.Replace(vbCr, "").Split(ControlChars.Lf))
         Dim i As Integer = lines.FindIndex(Function(l) l.StartsWith("LabdigURL="))
         If i < 0 Then

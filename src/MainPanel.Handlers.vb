@@ -34,14 +34,6 @@ Imports System.Windows.Media
 Partial Public Class MainPanel
     Inherits System.Windows.Window
 
-
-
-
-#Region "一些页面操作"
-
-#End Region
-
-
     Private Shared Sub OnHelpClick(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         LaunchHelpSite()
     End Sub

@@ -274,7 +274,7 @@ Partial Class MainPanel
     End Sub
     Public Sub OnResourceCenterButtonClicked()
         Dim IniFile As New AppConfig
-        Dim strLabdigURL As String = IniFile.INIGetStringValue()
+        Dim strLabdigURL As String = IniFile.GetLabdigURL()
         ' With no stored URL, the user is asked for one instead of launching anything.
         If strLabdigURL.Length = 0 Then
             ModifyLabdigURL()
@@ -296,7 +296,7 @@ Partial Class MainPanel
 
     Private Sub ModifyLabdigURL()
         Dim IniFile As New AppConfig
-        Dim strLabdigURL As String = IniFile.INIGetStringValue()
+        Dim strLabdigURL As String = IniFile.GetLabdigURL()
         Dim LabdigDLG As New DlgLabdigURL
         LabdigDLG.Owner = AppState.ActiveDrawingWindow
         LabdigDLG.URL = strLabdigURL
@@ -307,7 +307,7 @@ Partial Class MainPanel
 
                 ' The URL is saved only after Process.Start succeeds, so a URL that fails to
                 ' launch is not kept.
-                IniFile.INISetStringValue(strLabdigURL)
+                IniFile.SetLabdigURL(strLabdigURL)
                 BoardController.GetInstance().SetDisplayMode(BoardArgs.Normal)
             Catch
             End Try

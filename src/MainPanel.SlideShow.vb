@@ -12,10 +12,6 @@ Imports Evdenex.DrawingLib
 Partial Public Class MainPanel
     Inherits System.Windows.Window
 
-#Region " Windows 窗体设计器生成的代码 "
-
-#End Region
-
 #Region "Office PPT"
     Private Sub OpenPPT(ByVal fileName As String)
         Try

@@ -22,9 +22,6 @@ Imports Microsoft.Win32
 Partial Public Class MainPanel
     Inherits System.Windows.Window
 
-#Region "定义事件"
-#End Region
-
 #Region "MainPanelController 接口实现"
     Private Function addBgIconButton(ByVal bg As PaperBackground) As CustomRadioButton
 

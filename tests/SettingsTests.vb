@@ -11,15 +11,15 @@ Public Class AppConfigTests
     Assert.Equal("ZaltaRo", config.ProductName)
     Assert.Equal(0, CInt(config.SupportedFeatures))
     Assert.True(config.IsShowSplash)
-    Assert.Equal("", config.INIGetStringValue())
+    Assert.Equal("", config.GetLabdigURL())
   End Sub
 
   <Fact>
   Public Sub SavesTheUrlAndReadsItBack()
     Dim ini = Path.GetTempFileName()
     File.Copy(Path.Combine(AppContext.BaseDirectory, StringResolver.ResolveString(-138119231)), ini, True)
-    Call New AppConfig(ini).INISetStringValue("http://localhost/res")
-    Assert.Equal("http://localhost/res", New AppConfig(ini).INIGetStringValue())
+    Call New AppConfig(ini).SetLabdigURL("http://localhost/res")
+    Assert.Equal("http://localhost/res", New AppConfig(ini).GetLabdigURL())
     File.Delete(ini)
   End Sub
 
@@ -27,9 +27,9 @@ Public Class AppConfigTests
   Public Sub SavesTheUrlInANewLineWhenTheFileHasNone()
     Dim ini = Path.GetTempFileName()
     File.WriteAllText(ini, "[Settings]" & Environment.NewLine & "IsShowSplash=False")
-    Call New AppConfig(ini).INISetStringValue("http://localhost/res")
+    Call New AppConfig(ini).SetLabdigURL("http://localhost/res")
     Dim config As New AppConfig(ini)
-    Assert.Equal("http://localhost/res", config.INIGetStringValue())
+    Assert.Equal("http://localhost/res", config.GetLabdigURL())
     Assert.False(config.IsShowSplash)
     File.Delete(ini)
   End Sub
